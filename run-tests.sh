@@ -1,0 +1,30 @@
+#!/usr/bin/env bash
+# Builds the whole suite, starts the stand-ins that the tests need, and runs all tests under Mono.
+# Its last test line is "N passed, N failed".
+set -u
+cd "$(dirname "$0")"
+ROOT=$(pwd)
+export MONO_IOMAP=all
+dotnet build Obberen.slnx -nologo -v q 2>&1 | grep -E "error|Warn|Build succeeded" | grep -v "warning" ; rc=${PIPESTATUS[0]}
+if [ "$rc" -ne 0 ]; then echo "build failed"; echo "0 passed, 1 failed"; exit 1; fi
+
+PIDS=()
+cleanup() { for p in "${PIDS[@]}"; do kill "$p" 2>/dev/null; done; }
+trap cleanup EXIT
+if [ -z "${DISPLAY:-}" ]; then
+  Xvfb :99 -screen 0 1280x1024x24 >/dev/null 2>&1 & PIDS+=($!)
+  export DISPLAY=:99
+fi
+# STAND-INS (each started on this machine only, with a fresh data folder)
+sleep 1
+
+RUNNER=$(ls -d ~/.nuget/packages/xunit.runner.console/2.9.3/tools/net48/xunit.console.exe)
+OUT=$(mktemp)
+mono "$RUNNER" bin/tests/Tests.dll -noshadow "$@" 2>&1 | tee "$OUT"
+line=$(grep -E "=== TEST EXECUTION SUMMARY ===" -A 5 "$OUT" | grep -E "Total: " | tail -1)
+total=$(echo "$line" | sed -E 's/.*Total: ([0-9]+).*/\1/')
+failed=$(echo "$line" | sed -E 's/.*Failed: ([0-9]+).*/\1/')
+skipped=$(echo "$line" | sed -E 's/.*Skipped: ([0-9]+).*/\1/')
+if [ -z "$line" ]; then echo "0 passed, 1 failed"; exit 1; fi
+echo "$((total - failed - skipped)) passed, $failed failed"
+[ "$failed" -eq 0 ]
