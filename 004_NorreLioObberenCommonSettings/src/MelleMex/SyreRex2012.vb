@@ -64,7 +64,7 @@ Namespace MelleMex
             MyBase.New
             ' Every new instance starts at the address held in the application settings. Callers
             ' can reassign Url afterwards to reach another endpoint.
-            Me.Url = My.MySettings.Default.ObberenUpdater_MelleMex_SyreRex2012
+            Me.Url = My.MySettings.Default.PallComLibSt_MelleMex_SyreRex2012
             If (Me.IsLocalFileSystemWebService(Me.Url) = true) Then
                 Me.UseDefaultCredentials = true
                 ' This must come after the assignment above. Setting UseDefaultCredentials through
