@@ -16,6 +16,7 @@ if [ -z "${DISPLAY:-}" ]; then
   export DISPLAY=:99
 fi
 # STAND-INS (each started on this machine only, with a fresh data folder)
+export OBBEREN_WEBSERVICES_DATA=$(mktemp -d); cp -r stubs/WebServices/data/. "$OBBEREN_WEBSERVICES_DATA"; mono bin/WebServiceStandIn.exe 8731 "$OBBEREN_WEBSERVICES_DATA" >"$OBBEREN_WEBSERVICES_DATA.log" 2>&1 & PIDS+=($!)
 sleep 1
 
 RUNNER=$(ls -d ~/.nuget/packages/xunit.runner.console/2.9.3/tools/net48/xunit.console.exe)

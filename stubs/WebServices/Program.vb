@@ -76,6 +76,7 @@ Module Program
                                                                     w.WriteStartElement("soap", "Fault", SoapNs)
                                                                     w.WriteElementString("faultcode", "soap:Server")
                                                                     w.WriteElementString("faultstring", ex.Message)
+                                                                    w.WriteElementString("detail", "")
                                                                     w.WriteEndElement()
                                                                 End Sub))
             Return
