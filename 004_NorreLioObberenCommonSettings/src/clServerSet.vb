@@ -304,6 +304,7 @@ Public Class clServerSetDBSMS
     'Enumerations
     Public Enum ObberenApplication
         SMS2012 = 5
+        SMSTerminal = SMS2012
     End Enum
 
     'Private Declarations

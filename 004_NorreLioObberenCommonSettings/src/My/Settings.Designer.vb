@@ -52,6 +52,24 @@ Namespace My
                 Return CType(Me("PallComLibSt_MelleMex_SyreRex2012"),String)
             End Get
         End Property
+
+        <Global.System.Configuration.ApplicationScopedSettingAttribute(),  _
+         Global.System.Diagnostics.DebuggerNonUserCodeAttribute(),  _
+         Global.System.Configuration.DefaultSettingValueAttribute("")>  _
+        Public ReadOnly Property CalneroVal() As String
+            Get
+                Return CType(Me("CalneroVal"),String)
+            End Get
+        End Property
+
+        <Global.System.Configuration.ApplicationScopedSettingAttribute(),  _
+         Global.System.Diagnostics.DebuggerNonUserCodeAttribute(),  _
+         Global.System.Configuration.DefaultSettingValueAttribute("")>  _
+        Public ReadOnly Property CalneroVal2() As String
+            Get
+                Return CType(Me("CalneroVal2"),String)
+            End Get
+        End Property
     End Class
 End Namespace
 
