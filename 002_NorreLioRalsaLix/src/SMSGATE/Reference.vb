@@ -12,6 +12,72 @@ Imports System.Xml.Serialization
 Namespace SMSGATE
     
     ''' <summary>
+    ''' Client for the SMS gateway's web service (SOAP 1.1, document/literal wrapped). Its address
+    ''' comes from the program's setting ObberenSMS_SMSGATE_SendSMS.
+    ''' </summary>
+    <System.CodeDom.Compiler.GeneratedCodeAttribute("System.Web.Services", "2.0.50727.4927"),  _
+     System.Diagnostics.DebuggerStepThroughAttribute(),  _
+     System.ComponentModel.DesignerCategoryAttribute("code"),  _
+     System.Web.Services.WebServiceBindingAttribute(Name:="SendSMSSoap", [Namespace]:="http://smsgate.example/")>  _
+    Public Class SendSMS
+        Inherits System.Web.Services.Protocols.SoapHttpClientProtocol
+        
+        Public Sub New()
+            MyBase.New
+            Me.Url = My.MySettings.Default.ObberenSMS_SMSGATE_SendSMS
+        End Sub
+        
+        ''' <summary>
+        ''' The account's credits as text; a reply that is not a number means the login failed.
+        ''' </summary>
+        <System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://smsgate.example/CheckCredits", RequestNamespace:="http://smsgate.example/", ResponseNamespace:="http://smsgate.example/", Use:=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle:=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)>  _
+        Public Function CheckCredits(ByVal UserName As String, ByVal Password As String) As String
+            Dim results() As Object = Me.Invoke("CheckCredits", New Object() {UserName, Password})
+            Return CType(results(0),String)
+        End Function
+        
+        ''' <summary>
+        ''' Sends each row of the dsSMSBulk table; returns how many failed (0: all sent), or a
+        ''' negative value when the service itself failed.
+        ''' </summary>
+        <System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://smsgate.example/BulkSMS", RequestNamespace:="http://smsgate.example/", ResponseNamespace:="http://smsgate.example/", Use:=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle:=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)>  _
+        Public Function BulkSMS(ByVal UserName As String, ByVal Password As String, ByVal ds As System.Data.DataSet) As Long
+            Dim results() As Object = Me.Invoke("BulkSMS", New Object() {UserName, Password, ds})
+            Return CType(results(0),Long)
+        End Function
+        
+        ''' <summary>
+        ''' The account's replies with an ID above LastID.
+        ''' </summary>
+        <System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://smsgate.example/RepliesDataset", RequestNamespace:="http://smsgate.example/", ResponseNamespace:="http://smsgate.example/", Use:=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle:=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)>  _
+        Public Function RepliesDataset(ByVal UserName As String, ByVal Password As String, ByVal LastID As Long) As System.Data.DataSet
+            Dim results() As Object = Me.Invoke("RepliesDataset", New Object() {UserName, Password, LastID})
+            Return CType(results(0),System.Data.DataSet)
+        End Function
+    End Class
+    
+    <System.Diagnostics.DebuggerStepThroughAttribute(),  _
+     System.CodeDom.Compiler.GeneratedCodeAttribute("System.Web.Services", "2.0.50727.4927"),  _
+     System.ComponentModel.DesignerCategoryAttribute("code")>  _
+    Public Class CheckCreditsCompletedEventArgs
+        Inherits System.ComponentModel.AsyncCompletedEventArgs
+        
+        Private results() As Object
+        
+        Friend Sub New(ByVal results() As Object, ByVal exception As System.Exception, ByVal cancelled As Boolean, ByVal userState As Object)
+            MyBase.New(exception, cancelled, userState)
+            Me.results = results
+        End Sub
+        
+        Public ReadOnly Property Result() As String
+            Get
+                Me.RaiseExceptionIfNecessary
+                Return CType(Me.results(0),String)
+            End Get
+        End Property
+    End Class
+    
+    ''' <summary>
     ''' Every completion handler gets the sender and a typed args object whose Result matches that
     ''' call's return type.
     ''' </summary>

@@ -1,0 +1,48 @@
+Option Strict On
+Option Explicit On
+
+
+Namespace My
+
+    <Global.System.CodeDom.Compiler.GeneratedCodeAttribute("Microsoft.VisualStudio.Editors.SettingsDesigner.SettingsSingleFileGenerator", "9.0.0.0"),  _
+     Global.System.ComponentModel.EditorBrowsableAttribute(Global.System.ComponentModel.EditorBrowsableState.Advanced)>  _
+    Partial Friend NotInheritable Class MySettings
+        Inherits Global.System.Configuration.ApplicationSettingsBase
+
+        Private Shared defaultInstance As MySettings = CType(Global.System.Configuration.ApplicationSettingsBase.Synchronized(New MySettings), MySettings)
+
+        Public Shared ReadOnly Property [Default]() As MySettings
+            Get
+                Return defaultInstance
+            End Get
+        End Property
+
+        ''' <summary>
+        ''' The SMS gateway's address (SMSGATE.SendSMS). ObberenSMS.exe.config may point it elsewhere.
+        ''' </summary>
+        <Global.System.Configuration.ApplicationScopedSettingAttribute(),  _
+         Global.System.Diagnostics.DebuggerNonUserCodeAttribute(),  _
+         Global.System.Configuration.SpecialSettingAttribute(Global.System.Configuration.SpecialSetting.WebServiceUrl),  _
+         Global.System.Configuration.DefaultSettingValueAttribute("http://www.smsgate.example/SMSGateway/SendSMS.asmx")>  _
+        Public ReadOnly Property ObberenSMS_SMSGATE_SendSMS() As String
+            Get
+                Return CType(Me("ObberenSMS_SMSGATE_SendSMS"),String)
+            End Get
+        End Property
+    End Class
+End Namespace
+
+Namespace My
+
+    <Global.Microsoft.VisualBasic.HideModuleNameAttribute(),  _
+     Global.System.Diagnostics.DebuggerNonUserCodeAttribute()>  _
+    Friend Module MySettingsProperty
+
+        <Global.System.ComponentModel.Design.HelpKeywordAttribute("My.Settings")> _
+        Friend ReadOnly Property Settings() As Global.NorreLio.RalsaLix.My.MySettings
+            Get
+                Return Global.NorreLio.RalsaLix.My.MySettings.Default
+            End Get
+        End Property
+    End Module
+End Namespace

@@ -1,0 +1,14 @@
+Imports System.Data.SqlClient
+
+''' <summary>
+''' The SMS program's own system wide variables.
+''' </summary>
+Public Module mSystemVariables
+
+    Public cn As New SqlConnection                  ' The company database connection (cUser); the gateway calls close it when open.
+    Public ErrorDialog As New frmErrorDialog        ' The one error dialog every screen shows its errors in.
+    Public PL_ProductVersion As String = GetType(mSystemVariables).Assembly.GetName().Version.ToString()   ' The program's version (About)
+    Public PL_NameCustomer As String = ""           ' The customer the licence is registered to.
+    Friend PL_oCurrentUser As New cUser             ' The logged in user.
+
+End Module

@@ -1,0 +1,75 @@
+Imports System.Reflection
+Imports System.Windows.Forms
+
+''' <summary>
+''' Drives the programs' screens under Mono (needs a display, e.g. Xvfb on DISPLAY=:99). A click
+''' that opens modal dialogs is run by WithDialogs: a timer, ticking inside each dialog's modal loop,
+''' hands every newly shown modal form to the next handler, which answers it as a user would.
+''' </summary>
+Public Module UiHelpers
+
+    ''' <summary>
+    ''' Runs action; each modal form it shows goes, in order, to the next handler. Returns the
+    ''' text of each dialog handled (a MessageBox's message, else the form's caption) and fails
+    ''' when a handler is left over.
+    ''' </summary>
+    Public Function WithDialogs(ByVal action As Action, ParamArray handlers As Action(Of Form)()) As List(Of String)
+        Dim pending As New Queue(Of Action(Of Form))(handlers)
+        Dim texts As New List(Of String)
+        Dim handled As New HashSet(Of Form)
+        Dim tmr As New Timer With {.Interval = 50}
+        AddHandler tmr.Tick,
+            Sub()
+                handled.RemoveWhere(Function(f) Not f.Visible)
+                If pending.Count = 0 Then Return
+                For Each f As Form In Application.OpenForms.Cast(Of Form)().ToList()
+                    If f.Modal AndAlso f.Visible AndAlso Not handled.Contains(f) Then
+                        handled.Add(f)
+                        texts.Add(DialogText(f))
+                        pending.Dequeue()(f)
+                        Return
+                    End If
+                Next
+            End Sub
+        tmr.Start()
+        Try
+            action()
+        Finally
+            tmr.Dispose()
+        End Try
+        Assert.True(pending.Count = 0, pending.Count & " dialog(s) expected but not shown; shown: " & String.Join(" | ", texts))
+        Return texts
+    End Function
+
+    ''' <summary>A MessageBox's message (Mono keeps it in the field msgbox_text), else the caption.</summary>
+    Public Function DialogText(ByVal f As Form) As String
+        Dim fld As FieldInfo = f.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance)
+        If fld IsNot Nothing Then Return CStr(fld.GetValue(f))
+        Return f.Text
+    End Function
+
+    ''' <summary>Answers a dialog with the given button's result.</summary>
+    Public Function Answer(ByVal result As DialogResult) As Action(Of Form)
+        Return Sub(f) f.DialogResult = result
+    End Function
+
+    ''' <summary>Answers a file dialog: types the path into its file name box and presses Open/Save.</summary>
+    Public Function ChooseFile(ByVal path As String) As Action(Of Form)
+        Return Sub(f)
+                   Dim all As List(Of Control) = AllControls(f)
+                   all.OfType(Of ComboBox)().First(Function(c) c.GetType() Is GetType(ComboBox) AndAlso c.DropDownStyle = ComboBoxStyle.DropDown).Text = path
+                   all.OfType(Of Button)().First(Function(b) b.Text.Replace("&", "") = "Open" OrElse b.Text.Replace("&", "") = "Save").PerformClick()
+               End Sub
+    End Function
+
+    ''' <summary>The control and all controls inside it.</summary>
+    Public Function AllControls(ByVal parent As Control) As List(Of Control)
+        Dim list As New List(Of Control)
+        For Each c As Control In parent.Controls
+            list.Add(c)
+            list.AddRange(AllControls(c))
+        Next
+        Return list
+    End Function
+
+End Module
