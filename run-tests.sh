@@ -16,6 +16,7 @@ if [ -z "${DISPLAY:-}" ]; then
   export DISPLAY=:99
 fi
 # STAND-INS (each started on this machine only, with a fresh data folder)
+export OBBEREN_SQL_DATA=$(mktemp -d); mono bin/SqlServerStandIn.exe 1433 "$OBBEREN_SQL_DATA" >"$OBBEREN_SQL_DATA.log" 2>&1 & PIDS+=($!)
 export OBBEREN_WEBSERVICES_DATA=$(mktemp -d); cp -r stubs/WebServices/data/. "$OBBEREN_WEBSERVICES_DATA"; mono bin/WebServiceStandIn.exe 8731 "$OBBEREN_WEBSERVICES_DATA" >"$OBBEREN_WEBSERVICES_DATA.log" 2>&1 & PIDS+=($!)
 sleep 1
 
