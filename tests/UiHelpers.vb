@@ -17,16 +17,23 @@ Public Module UiHelpers
         Dim pending As New Queue(Of Action(Of Form))(handlers)
         Dim texts As New List(Of String)
         Dim handled As New HashSet(Of Form)
+        Dim failure As Exception = Nothing
         Dim tmr As New Timer With {.Interval = 50}
         AddHandler tmr.Tick,
             Sub()
                 handled.RemoveWhere(Function(f) Not f.Visible)
-                If pending.Count = 0 Then Return
                 For Each f As Form In Application.OpenForms.Cast(Of Form)().ToList()
                     If f.Modal AndAlso f.Visible AndAlso Not handled.Contains(f) Then
                         handled.Add(f)
                         texts.Add(DialogText(f))
-                        pending.Dequeue()(f)
+                        ' A dialog nobody expected is cancelled, so the test fails instead of hanging.
+                        ' A handler that fails cancels its dialog; its failure is thrown when action returns.
+                        Try
+                            If pending.Count = 0 Then f.DialogResult = DialogResult.Cancel Else pending.Dequeue()(f)
+                        Catch ex As Exception
+                            If failure Is Nothing Then failure = ex
+                            f.DialogResult = DialogResult.Cancel
+                        End Try
                         Return
                     End If
                 Next
@@ -37,7 +44,8 @@ Public Module UiHelpers
         Finally
             tmr.Dispose()
         End Try
-        Assert.True(pending.Count = 0, pending.Count & " dialog(s) expected but not shown; shown: " & String.Join(" | ", texts))
+        If failure IsNot Nothing Then Throw New Exception("A dialog's handler failed: " & failure.Message, failure)
+        Assert.True(texts.Count = handlers.Length, handlers.Length & " dialog(s) expected; shown: " & String.Join(" | ", texts))
         Return texts
     End Function
 
