@@ -35,7 +35,8 @@ Public Module mMain
             frm.lblDBUpWarning.Visible = upd.DBVersion <> dbVersion
             frm.lblDatePublished.Text = upd.DatePublished.ToLongDateString()
             frm.txtNotes.Text = upd.Notes
-            If upd.VersionHistory IsNot Nothing Then frm.rtfAllHistory.LoadFile(New IO.MemoryStream(upd.VersionHistory), RichTextBoxStreamType.RichText)
+            ' The box gets its handle before its text: under Mono, a handle made later over mixed fonts throws.
+            If upd.VersionHistory IsNot Nothing AndAlso frm.rtfAllHistory.Handle <> IntPtr.Zero Then frm.rtfAllHistory.LoadFile(New IO.MemoryStream(upd.VersionHistory), RichTextBoxStreamType.RichText)
             frm.optAutomatic.Enabled = upd.CanAutoUpdate
             frm.optAutomatic.Checked = upd.CanAutoUpdate
             frm.optDownload.Checked = Not upd.CanAutoUpdate
