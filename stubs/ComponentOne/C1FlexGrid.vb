@@ -179,7 +179,7 @@ Namespace Global.C1.Win.C1FlexGrid
                 Return _view.Rows.Count + HeaderRows
             End Get
             Set(ByVal value As Integer)
-                Dim wanted As Integer = Math.Max(0, value - HeaderRows)
+                Dim wanted As Integer = Math.Max(value, _fixedRows) - HeaderRows
                 While _view.Rows.Count > wanted
                     _view.Rows.RemoveAt(_view.Rows.Count - 1)
                 End While
@@ -331,7 +331,7 @@ Namespace Global.C1.Win.C1FlexGrid
             End Select
         End Sub
 
-        ''' <summary>Makes the view's columns from the specs (this empties the rows).</summary>
+        ''' <summary>Makes the view's columns from the specs; this leaves only the fixed rows.</summary>
         Private Sub BuildColumns()
             _view.Columns.Clear()
             _view.ColumnHeadersVisible = HeaderRows > 0
@@ -361,10 +361,14 @@ Namespace Global.C1.Win.C1FlexGrid
                 _view.Columns.Add(column)
             Next
             ApplyExtendLastCol()
+            If _view.Columns.Count > 0 Then RowCount = _fixedRows
         End Sub
 
         Private Sub ApplyExtendLastCol()
-            Dim last As DataGridViewColumn = _view.Columns.GetLastColumn(DataGridViewElementStates.Visible, DataGridViewElementStates.None)
+            Dim last As DataGridViewColumn = Nothing
+            For Each column As DataGridViewColumn In _view.Columns
+                If column.Visible Then last = column
+            Next
             For Each column As DataGridViewColumn In _view.Columns
                 column.AutoSizeMode = If(_extendLastCol AndAlso column Is last, DataGridViewAutoSizeColumnMode.Fill, DataGridViewAutoSizeColumnMode.None)
             Next
