@@ -5,6 +5,10 @@
 '''   ObberenExample.exe db NAME SERVER DATABASE TABLE USER PASSWORD [PORT]
 '''       writes (or replaces) the database connection entry NAME that the SMS program imports
 '''       recipients from (clServerSetDBSMS) and reads it back.
+'''   ObberenExample.exe company SERVER LOGIN PASSWORD NAME
+'''       makes the company database paldbNAME on the SQL Server SERVER (001's clDBOpts) with a GL
+'''       template and a user's settings (clUserSet), backs it up, restores it as paldbNAMECopy and
+'''       reads the user's settings back from the copy.
 ''' Every run then lists what is stored and reports the licence state of each edition.
 ''' </summary>
 Module Program
@@ -32,8 +36,30 @@ Module Program
                 oDBSet.Add(oEntry)
                 oDBSet.SaveSettings()
                 Console.WriteLine("Wrote the database connection entry " & args(1) & ".")
+            ElseIf args.Length = 5 AndAlso args(0) = "company" Then
+                ' 001 as a caller uses it: a new Business company, its GL accounts and a user's
+                ' settings, backed up and restored as a second company, where the settings are read.
+                Using cn As New SqlClient.SqlConnection("Data Source=" & args(1) & ";User ID=" & args(2) & ";Password=" & args(3) & ";Initial Catalog=master;Pooling=False")
+                    cn.Open()
+                    Dim oDB As New clDBOpts(cn, clDBOpts.ObberenApplication.Business2012)
+                    oDB.NewDB(args(4))
+                    oDB.InsertGLTemplate()
+                    Dim oUser As New clUserSet(cn, False, "admin")
+                    oUser.DaysCustAged = 45
+                    oUser.SaveSettingsOnAppClose()
+                    Dim sCopy As String = clDBOpts.DatabasePrefix & args(4) & "Copy"
+                    oDB.BackupCurrent("C:\" & args(4) & ".palbk")
+                    oDB.RestoreDBAsNew("C:\" & args(4) & ".palbk", sCopy)
+                    cn.ChangeDatabase(sCopy)
+                    Console.WriteLine("Company " & clDBOpts.DatabasePrefix & args(4) & " made with " & _
+                                      New SqlClient.SqlCommand("SELECT COUNT(*) FROM tblAccounts", cn).ExecuteScalar() & _
+                                      " accounts, backed up to C:\" & args(4) & ".palbk and restored as " & sCopy & ".")
+                    Dim oUserRead As New clUserSet(cn, False, "admin")
+                    Console.WriteLine("  user admin's settings in " & sCopy & ": days for customer ageing " & oUserRead.DaysCustAged & _
+                                      ", read back as written: " & (oUserRead.DaysCustAged = 45))
+                End Using
             ElseIf args.Length > 0 Then
-                Console.WriteLine("Usage: ObberenExample.exe [sms USER PASSWORD | db NAME SERVER DATABASE TABLE USER PASSWORD [PORT]]")
+                Console.WriteLine("Usage: ObberenExample.exe [sms USER PASSWORD | db NAME SERVER DATABASE TABLE USER PASSWORD [PORT] | company SERVER LOGIN PASSWORD NAME]")
                 Return 2
             End If
 

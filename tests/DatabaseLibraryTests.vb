@@ -261,6 +261,21 @@ Public Class DatabaseLibraryTests
         Assert.Equal("Acme", db.ReturnCoNameWithoutPrefix("paldbAcme"))
     End Sub
 
+    <Fact>
+    Public Sub ExampleMakesACompanyAndReadsAUsersSettingsBackFromItsRestoredCopy()
+        Dim exe As String = Path.GetFullPath(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "..", "ObberenExample.exe"))
+        Dim psi As New Diagnostics.ProcessStartInfo("mono", """" & exe & """ company 127.0.0.1,1433 sa StandIn.sa1 Example" & Run)
+        psi.UseShellExecute = False
+        psi.RedirectStandardOutput = True
+        psi.EnvironmentVariables("MONO_IOMAP") = "all"
+        Using p As Diagnostics.Process = Diagnostics.Process.Start(psi)
+            Dim output As String = p.StandardOutput.ReadToEnd()
+            p.WaitForExit()
+            Assert.Contains("Company paldbExample" & Run & " made with 12 accounts", output)
+            Assert.Contains("days for customer ageing 45, read back as written: True", output)
+        End Using
+    End Sub
+
     ' ---- the rules the jobs rest on ----
 
     <Fact>
