@@ -78,9 +78,12 @@ Public Class DatabaseLibraryTests
                 Exec(cn, "DELETE FROM tblAccounts")
                 db.InsertExtendedGLTemplate("ZAR")
                 Assert.True(CInt(Scalar(cn, "SELECT COUNT(*) FROM tblAccounts")) > generic And generic > 0)
-                Using dr As SqlDataReader = New SqlCommand("SELECT intGLNumber FROM tblAccounts", cn).ExecuteReader()
+                ' Each account's number lies in its type's range, and its class belongs to that type.
+                Using dr As SqlDataReader = New SqlCommand("SELECT intGLNumber, intGLClass FROM tblAccounts", cn).ExecuteReader()
                     While dr.Read()
-                        Assert.NotEqual(0, CInt(mSysFunctions.AccountType(dr.GetInt32(0))))
+                        Dim cls As Integer = dr.GetInt32(1)
+                        Dim type As Integer = If(cls <= 9, 1, If(cls <= 20, 2, If(cls <= 28, 3, If(cls <= 33, 4, 5))))
+                        Assert.Equal(type, CInt(mSysFunctions.AccountType(dr.GetInt32(0))))
                     End While
                 End Using
             End Using
