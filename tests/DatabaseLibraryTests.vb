@@ -11,11 +11,12 @@ Imports App = NorreLio.Obberen.Common.Database.clDBOpts.ObberenApplication
 Public Class DatabaseLibraryTests
 
     Private Const Login As String = "Data Source=127.0.0.1,1433;User ID=sa;Password=StandIn.sa1;Pooling=False;Initial Catalog="
-    ' Company names differ from run to run, so the tests can run again on the same stand-in.
+    ' New companies' names differ from run to run; the sample companies' names are fixed, so their
+    ' tests need a fresh stand-in, as run-tests.sh starts.
     Private Shared ReadOnly Run As String = (DateTime.UtcNow.Ticks \ 10000000 Mod 1000000).ToString
 
-    Private Shared Function Open(Optional ByVal database As String = "master") As SqlConnection
-        Dim cn As New SqlConnection(Login & database)
+    Private Shared Function Open() As SqlConnection
+        Dim cn As New SqlConnection(Login & "master")
         cn.Open()
         Return cn
     End Function
