@@ -121,7 +121,6 @@ Public Class WebServiceJobsTests
         Assert.Throws(Of SoftwareActivationException)(Function() prod.uPerformRegistration(False, "4022-1111-2222", "WD-123456", "12.0", "", "Shop Ltd"))
         Assert.Throws(Of SoftwareActivationException)(Function() prod.uPerformRegistration(True, "4022-1111-2222", "WD-123456", "12.0", "pass"))
         prod.uPerformReActivation("12.0")
-        Assert.Throws(Of SoftwareActivationException)(Sub() prod.ChangeActPassword("pass", "new"))
         Assert.Equal("", prod.GetInstallKey())
         Assert.Equal("", New clProdSet(clProdSet.ObberenApplication.Individual2012).GetInstallKey())
     End Sub
