@@ -183,6 +183,33 @@ Public Class SmsProgramTests
     End Sub
 
     <Fact>
+    Public Sub ErrorReportStartsFromAndSavesTheReportChoices()
+        Dim choices As New clGlobalSet(clGlobalSet.ObberenApplication.SMS2012)
+        choices.ErrorSendProductKey = True
+        choices.ErrorContactEmail = "old@example.com"
+        choices.SaveSettings()
+        Dim shownWith As Object() = Nothing
+        Dim owner As Form = _sms
+        Dim fillIn As Action(Of Form) =
+            Sub(f)
+                Dim report As frmErrorReport = CType(f, frmErrorReport)
+                shownWith = {report.chkSendKey.Checked, report.txtEmail.Text}
+                report.chkSendKey.Checked = False
+                report.txtEmail.Text = "new@example.com"
+                report.OK_Button.PerformClick()
+            End Sub
+        ' Report's dialogs open inside the error dialog's handler, so they are answered by a nested WithDialogs.
+        WithDialogs(Sub() mSystemVariables.ErrorDialog.Show(New Exception("Something else"), owner),
+                    Sub(f)
+                        WithDialogs(Sub() CType(f, frmErrorDialog).cmdReport.PerformClick(), fillIn, Answer(DialogResult.OK))   ' sent, or could not be sent
+                        If f.Visible Then CType(f, frmErrorDialog).Cancel_Button.PerformClick()
+                    End Sub)
+        Assert.Equal({True, "old@example.com"}, shownWith)
+        Dim saved As New clGlobalSet(clGlobalSet.ObberenApplication.SMS2012)
+        Assert.Equal({False, True, "new@example.com"}, {saved.ErrorSendProductKey, saved.ErrorContactMe, saved.ErrorContactEmail})
+    End Sub
+
+    <Fact>
     Public Sub MainWindowRestoresAndSavesItsSizeAndState()
         Dim saved As New clGlobalSet(clGlobalSet.ObberenApplication.SMS2012)
         saved.MainWidth = 700

@@ -16,7 +16,8 @@ Public Module UiHelpers
     Public Function WithDialogs(ByVal action As Action, ParamArray handlers As Action(Of Form)()) As List(Of String)
         Dim pending As New Queue(Of Action(Of Form))(handlers)
         Dim texts As New List(Of String)
-        Dim handled As New HashSet(Of Form)
+        ' Dialogs already open belong to an outer WithDialogs.
+        Dim handled As New HashSet(Of Form)(Application.OpenForms.Cast(Of Form)().Where(Function(f) f.Modal AndAlso f.Visible))
         Dim failure As Exception = Nothing
         Dim tmr As New Timer With {.Interval = 50}
         AddHandler tmr.Tick,
