@@ -157,7 +157,7 @@ Public Class SmsProgramTests
             Function(name)
                 Dim file As String = Path.Combine(Application.StartupPath, name)
                 If Not IO.File.Exists(file) Then Return "Not Found"
-                Dim info = FileVersionInfo.GetVersionInfo(file)
+                Dim info = System.Diagnostics.FileVersionInfo.GetVersionInfo(file)
                 Return info.FileMajorPart & "." & info.FileMinorPart & "." & info.FileBuildPart
             End Function)
         Assert.Equal(expected, rows)
