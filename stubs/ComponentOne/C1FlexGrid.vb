@@ -48,7 +48,7 @@ Namespace Global.C1.Win.C1FlexGrid
                 .AllowUserToDeleteRows = False
                 .AllowUserToResizeRows = False
                 .MultiSelect = False
-                .SelectionMode = DataGridViewSelectionMode.CellSelect
+                .SelectionMode = DataGridViewSelectionMode.RowHeaderSelect
                 .RowHeadersWidthSizeMode = DataGridViewRowHeadersWidthSizeMode.DisableResizing
                 .ColumnHeadersHeightSizeMode = DataGridViewColumnHeadersHeightSizeMode.DisableResizing
                 .BackgroundColor = SystemColors.Window
@@ -57,6 +57,7 @@ Namespace Global.C1.Win.C1FlexGrid
             AddHandler _view.CurrentCellDirtyStateChanged, AddressOf View_CurrentCellDirtyStateChanged
             AddHandler _view.CurrentCellChanged, AddressOf View_CurrentCellChanged
             AddHandler _view.DataError, AddressOf View_DataError
+            AddHandler _view.RowsRemoved, AddressOf View_RowsRemoved
             Controls.Add(_view)
             ColumnInfo = "1,1,0,0,0,105,Columns:"
         End Sub
@@ -180,9 +181,14 @@ Namespace Global.C1.Win.C1FlexGrid
             End Get
             Set(ByVal value As Integer)
                 Dim wanted As Integer = Math.Max(value, _fixedRows) - HeaderRows
-                While _view.Rows.Count > wanted
-                    _view.Rows.RemoveAt(_view.Rows.Count - 1)
-                End While
+                _setting = True
+                Try
+                    While _view.Rows.Count > wanted
+                        _view.Rows.RemoveAt(_view.Rows.Count - 1)
+                    End While
+                Finally
+                    _setting = False
+                End Try
                 While _view.Rows.Count < wanted
                     AddRow()
                 End While
@@ -333,7 +339,13 @@ Namespace Global.C1.Win.C1FlexGrid
 
         ''' <summary>Makes the view's columns from the specs; this leaves only the fixed rows.</summary>
         Private Sub BuildColumns()
-            _view.Columns.Clear()
+            _setting = True
+            Try
+                _view.Rows.Clear()
+                _view.Columns.Clear()
+            Finally
+                _setting = False
+            End Try
             _view.ColumnHeadersVisible = HeaderRows > 0
             _view.RowHeadersVisible = HeaderCols > 0
             If HeaderCols > 0 Then
@@ -488,6 +500,11 @@ Namespace Global.C1.Win.C1FlexGrid
             If _view.IsCurrentCellDirty AndAlso TypeOf _view.CurrentCell Is DataGridViewCheckBoxCell Then
                 _view.CommitEdit(DataGridViewDataErrorContexts.Commit)
             End If
+        End Sub
+
+        ' With AllowDelete, a row picked by its header is deleted with the Delete key.
+        Private Sub View_RowsRemoved(ByVal sender As Object, ByVal e As DataGridViewRowsRemovedEventArgs)
+            If Not _setting Then RaiseEvent GridChanged(Me, New GridChangedEventArgs)
         End Sub
 
         Private Sub View_CurrentCellChanged(ByVal sender As Object, ByVal e As EventArgs)
