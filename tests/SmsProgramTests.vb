@@ -198,12 +198,13 @@ Public Class SmsProgramTests
                 report.txtEmail.Text = "new@example.com"
                 report.OK_Button.PerformClick()
             End Sub
-        ' Report's dialogs open inside the error dialog's handler, so they are answered by a nested WithDialogs.
         WithDialogs(Sub() mSystemVariables.ErrorDialog.Show(New Exception("Something else"), owner),
                     Sub(f)
-                        WithDialogs(Sub() CType(f, frmErrorDialog).cmdReport.PerformClick(), fillIn, Answer(DialogResult.OK))   ' sent, or could not be sent
+                        CType(f, frmErrorDialog).cmdReport.PerformClick()
                         If f.Visible Then CType(f, frmErrorDialog).Cancel_Button.PerformClick()
-                    End Sub)
+                    End Sub,
+                    fillIn,
+                    Answer(DialogResult.OK))            ' sent, or could not be sent
         Assert.Equal({True, "old@example.com"}, shownWith)
         Dim saved As New clGlobalSet(clGlobalSet.ObberenApplication.SMS2012)
         Assert.Equal({False, True, "new@example.com"}, {saved.ErrorSendProductKey, saved.ErrorContactMe, saved.ErrorContactEmail})

@@ -19,14 +19,19 @@ Public Module UiHelpers
         ' Dialogs already open belong to an outer WithDialogs.
         Dim handled As New HashSet(Of Form)(Application.OpenForms.Cast(Of Form)().Where(Function(f) f.Modal AndAlso f.Visible))
         Dim failure As Exception = Nothing
-        Dim tmr As New Timer With {.Interval = 50}
-        AddHandler tmr.Tick,
-            Sub()
+        Dim onTick As EventHandler = Nothing
+        onTick =
+            Sub(sender, e)
                 handled.RemoveWhere(Function(f) Not f.Visible)
                 For Each f As Form In Application.OpenForms.Cast(Of Form)().ToList()
                     If f.Modal AndAlso f.Visible AndAlso Not handled.Contains(f) Then
                         handled.Add(f)
                         texts.Add(DialogText(f))
+                        ' A timer does not tick again while its handler runs, so a dialog that the
+                        ' handler opens is answered by a timer of its own (the next handler in line).
+                        Dim inner As New Timer With {.Interval = 50}
+                        AddHandler inner.Tick, onTick
+                        inner.Start()
                         ' A dialog nobody expected is cancelled, so the test fails instead of hanging.
                         ' A handler that fails cancels its dialog; its failure is thrown when action returns.
                         Try
@@ -34,11 +39,15 @@ Public Module UiHelpers
                         Catch ex As Exception
                             If failure Is Nothing Then failure = ex
                             f.DialogResult = DialogResult.Cancel
+                        Finally
+                            inner.Dispose()
                         End Try
                         Return
                     End If
                 Next
             End Sub
+        Dim tmr As New Timer With {.Interval = 50}
+        AddHandler tmr.Tick, onTick
         tmr.Start()
         Try
             action()
