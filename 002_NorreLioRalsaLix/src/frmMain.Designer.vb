@@ -20,6 +20,7 @@ Partial Class frmMain
         Me.btnNewMessage = New System.Windows.Forms.ToolStripButton
         Me.btnReplies = New System.Windows.Forms.ToolStripButton
         Me.btnCredits = New System.Windows.Forms.ToolStripButton
+        Me.btnUpdates = New System.Windows.Forms.ToolStripButton
         Me.btnAbout = New System.Windows.Forms.ToolStripButton
         Me.btnExit = New System.Windows.Forms.ToolStripButton
         Me.PictureBox1 = New System.Windows.Forms.PictureBox
@@ -28,7 +29,7 @@ Partial Class frmMain
         '
         'ToolStrip1
         '
-        Me.ToolStrip1.Items.AddRange(New System.Windows.Forms.ToolStripItem() {Me.btnNewMessage, Me.btnReplies, Me.btnCredits, Me.btnAbout, Me.btnExit})
+        Me.ToolStrip1.Items.AddRange(New System.Windows.Forms.ToolStripItem() {Me.btnNewMessage, Me.btnReplies, Me.btnCredits, Me.btnUpdates, Me.btnAbout, Me.btnExit})
         Me.ToolStrip1.Name = "ToolStrip1"
         '
         'btnNewMessage
@@ -48,6 +49,11 @@ Partial Class frmMain
         Me.btnCredits.Image = My.Resources.Resources.Find
         Me.btnCredits.Name = "btnCredits"
         Me.btnCredits.Text = "Check Credits"
+        '
+        'btnUpdates
+        '
+        Me.btnUpdates.Name = "btnUpdates"
+        Me.btnUpdates.Text = "Check for Updates"
         '
         'btnAbout
         '
@@ -87,6 +93,7 @@ Partial Class frmMain
     Friend WithEvents btnNewMessage As System.Windows.Forms.ToolStripButton
     Friend WithEvents btnReplies As System.Windows.Forms.ToolStripButton
     Friend WithEvents btnCredits As System.Windows.Forms.ToolStripButton
+    Friend WithEvents btnUpdates As System.Windows.Forms.ToolStripButton
     Friend WithEvents btnAbout As System.Windows.Forms.ToolStripButton
     Friend WithEvents btnExit As System.Windows.Forms.ToolStripButton
     Friend WithEvents PictureBox1 As System.Windows.Forms.PictureBox

@@ -1,8 +1,8 @@
 Imports NorreLio.Obberen.Common.Settings
 
 ''' <summary>
-''' The program's main window: opens a new message, the replies, the credits check and About, and
-''' keeps its size and window state in the SMS edition's global settings.
+''' The program's main window: opens a new message, the replies, the credits check, About and
+''' the updater, and keeps its size and window state in the SMS edition's global settings.
 ''' </summary>
 Public Class frmMain
 
@@ -40,6 +40,15 @@ Public Class frmMain
         Using frm As New frmSMSCreditsCheck
             frm.ShowDialog(Me)
         End Using
+    End Sub
+
+    Private Sub btnUpdates_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnUpdates.Click
+        ' The updater beside this program: product, installed build, installed database version.
+        Try
+            Process.Start(IO.Path.Combine(Application.StartupPath, "ObberenUpdater.exe"), CInt(CalneroProductNumber.SMS) & " " & My.Application.Info.Version.Build & " " & NorreLio.Obberen.Common.Database.clDBOpts.DatabaseVersionSMS)
+        Catch ex As Exception
+            mSystemVariables.ErrorDialog.Show(ex, Me)
+        End Try
     End Sub
 
     Private Sub btnAbout_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnAbout.Click
