@@ -11,14 +11,18 @@ if [ "$rc" -ne 0 ]; then echo "build failed"; echo "0 passed, 1 failed"; exit 1;
 PIDS=()
 cleanup() { for p in "${PIDS[@]}"; do kill "$p" 2>/dev/null; done; }
 trap cleanup EXIT
-if [ -z "${DISPLAY:-}" ]; then
-  Xvfb :99 -screen 0 1280x1024x24 >/dev/null 2>&1 & PIDS+=($!)
-  export DISPLAY=:99
-fi
+# A display of the tests' own, on the first free number.
+XFD=$(mktemp)
+Xvfb -displayfd 4 -screen 0 1280x1024x24 4>"$XFD" >/dev/null 2>&1 & PIDS+=($!)
+for i in $(seq 50); do [ -s "$XFD" ] && break; sleep 0.1; done
+export DISPLAY=:$(head -1 "$XFD")
 # STAND-INS (each started on this machine only, with a fresh data folder)
 export OBBEREN_SQL_DATA=$(mktemp -d); mono bin/SqlServerStandIn.exe 1433 "$OBBEREN_SQL_DATA" >"$OBBEREN_SQL_DATA.log" 2>&1 & PIDS+=($!)
 export OBBEREN_WEBSERVICES_DATA=$(mktemp -d); cp -r stubs/WebServices/data/. "$OBBEREN_WEBSERVICES_DATA"; mono bin/WebServiceStandIn.exe 8731 "$OBBEREN_WEBSERVICES_DATA" >"$OBBEREN_WEBSERVICES_DATA.log" 2>&1 & PIDS+=($!)
-sleep 1
+# Wait until both listen.
+for port in 1433 8731; do
+  for i in $(seq 100); do (exec 5<>/dev/tcp/127.0.0.1/$port) 2>/dev/null && break; sleep 0.2; done
+done
 
 RUNNER=$(ls -d ~/.nuget/packages/xunit.runner.console/2.9.3/tools/net48/xunit.console.exe)
 OUT=$(mktemp)
