@@ -1,6 +1,8 @@
 Imports System.Data.SqlClient
+Imports System.Windows.Forms
 Imports NorreLio.Obberen.Common.Settings
 Imports NorreLio.Obberen.Common.Settings.mEnums
+Imports NorreLio.RalsaLix
 
 ''' <summary>
 ''' The jobs that run on SQL Server, against the SQL Server stand-in that run-tests.sh starts on
@@ -131,6 +133,203 @@ Public Class SqlServerJobsTests
         Assert.Equal(4060, Assert.Throws(Of SqlException)(Function() New clUserSet(noDb, True)).Number)
         Dim badLogin As New SqlConnection(Server.Replace("StandIn.sa1", "wrong") & "master")
         Assert.Equal(18456, Assert.Throws(Of SqlException)(Function() New clUserSet(badLogin, True)).Number)
+    End Sub
+
+End Class
+
+''' <summary>
+''' 002's import of recipients from a table of a SQL database (frmSMSMessagesDB), opened from the
+''' SMS program's message window as a user does, on a contacts table in the SQL Server stand-in.
+''' </summary>
+Public Class SmsDatabaseImportTests
+    Implements IDisposable
+
+    Private Const Server As String = "Data Source=127.0.0.1,1433;User ID=sa;Password=StandIn.sa1;Pooling=False;Initial Catalog="
+    Private Shared ReadOnly Contacts As String = "Contacts" & (DateTime.UtcNow.Ticks \ 10000000 Mod 1000000).ToString
+    Private ReadOnly _sms As New frmSMSMessages
+
+    Public Sub New()
+        Using cn As New SqlConnection(Server & "master")
+            cn.Open()
+            If CInt(New SqlCommand("SELECT COUNT(*) FROM sys.databases WHERE name = '" & Contacts & "'", cn).ExecuteScalar()) = 0 Then
+                Call New SqlCommand("CREATE DATABASE " & Contacts, cn).ExecuteNonQuery()
+                cn.ChangeDatabase(Contacts)
+                Call New SqlCommand("CREATE TABLE tblContacts (ID INT IDENTITY(1,1) PRIMARY KEY, Name NVARCHAR(50), Company NVARCHAR(50), Cell NVARCHAR(20), Town NVARCHAR(30), Age INT) " &
+                                    "INSERT INTO tblContacts VALUES (N'Dee', N'Delta', N'0841112222', N'Paarl', 20) " &
+                                    "INSERT INTO tblContacts VALUES (N'Ann', N'Acme', N'+27 82 123 4567', N'Cape Town', 30) " &
+                                    "INSERT INTO tblContacts VALUES (N'Cy', N'Corp', N'12345', N'Cape Town', 50) " &
+                                    "INSERT INTO tblContacts VALUES (N'Bob', N'Beta', N'083 555 1234', N'Durban', 40)", cn).ExecuteNonQuery()
+            End If
+        End Using
+        SaveEntry("StandIn.sa1")
+        _sms.Show()
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        _sms.Dispose()
+    End Sub
+
+    ''' <summary>The connection entry "Contacts", as clServerSetDBSMS saves it.</summary>
+    Private Shared Sub SaveEntry(ByVal password As String)
+        File.Delete(Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData), "Obberen", "SMSDBServSet12.xml"))
+        Dim entries As New clServerSetDBSMS(clServerSetDBSMS.ObberenApplication.SMSTerminal)
+        entries.Add(New clServerSetDB With {.ServerName = "Contacts", .ServerLocation = "127.0.0.1", .UserName = "sa", .Password = password, .DatabaseName = Contacts, .TableName = "tblContacts"})
+        entries.SaveSettings()
+    End Sub
+
+    Private Shared Sub Pick(ByVal box As ComboBox, ByVal text As String)
+        box.SelectedIndex = box.FindStringExact(text)
+    End Sub
+
+    ''' <summary>Chooses the entry and presses Select.</summary>
+    Private Shared Sub SelectContacts(ByVal dlg As frmSMSMessagesDB)
+        Pick(dlg.cboDatabase, "Contacts")
+        dlg.cmdSelectDB.PerformClick()
+    End Sub
+
+    ''' <summary>Sets filter 1 and the name, company, cellphone and sort fields, then presses Get Data.</summary>
+    Private Shared Sub GetData(ByVal dlg As frmSMSMessagesDB, ByVal field As String, ByVal op As Integer, ByVal value As String, ByVal sortBy As String)
+        dlg.chkFilter1.Checked = True
+        Pick(dlg.cboFilter1, field)
+        dlg.cboOperator1.SelectedIndex = op
+        dlg.txtFilter1.Text = value
+        Pick(dlg.cboFieldName, "Name")
+        Pick(dlg.cboFieldCompany, "Company")
+        Pick(dlg.cboFieldCellphone, "Cell")
+        Pick(dlg.cboSortBy, sortBy)
+        dlg.cmdGetData.PerformClick()
+    End Sub
+
+    Private Shared Function Grid(ByVal dlg As frmSMSMessagesDB) As String()
+        Return Enumerable.Range(1, dlg.flxContacts.Rows.Count - 1).Select(Function(r) CStr(dlg.flxContacts(r, 1)) & "|" & CStr(dlg.flxContacts(r, 2)) & "|" & CStr(dlg.flxContacts(r, 3))).ToArray()
+    End Function
+
+    Private Function Recipients() As String()
+        Return _sms.lstRecipients.Items.Cast(Of Object)().Select(Function(o) CStr(o)).ToArray()
+    End Function
+
+    ' ---- the job ----
+
+    <Fact>
+    Public Sub TickedTenDigitNumbersOfTheTableBecomeRecipients()
+        Dim columns As String() = Nothing
+        Dim rows As String() = Nothing
+        Dim ticks As Boolean() = Nothing
+        WithDialogs(Sub() _sms.btnDatabase.PerformClick(),
+                    Sub(f)
+                        Dim dlg As frmSMSMessagesDB = CType(f, frmSMSMessagesDB)
+                        SelectContacts(dlg)
+                        columns = dlg.cboFieldName.Items.Cast(Of Object)().Select(Function(o) CStr(o)).ToArray()
+                        GetData(dlg, "Town", 0, "Cape Town", "Name")
+                        rows = Grid(dlg)
+                        dlg.chkSelectAll.Checked = True
+                        ticks = {CBool(dlg.flxContacts(1, 0)), CBool(dlg.flxContacts(2, 0))}
+                        dlg.OK_Button.PerformClick()
+                    End Sub)
+        Assert.Equal({"Age", "Cell", "Company", "ID", "Name", "Town"}, columns)
+        Assert.Equal({"Ann|Acme|0821234567", "Cy|Corp|12345"}, rows)
+        Assert.Equal({True, False}, ticks)
+        Assert.Equal({"0821234567"}, Recipients())
+    End Sub
+
+    ' ---- the rules it rests on ----
+
+    <Theory>
+    <InlineData(0, "30", "Ann")>
+    <InlineData(1, "30", "Bob,Cy,Dee")>
+    <InlineData(2, "35", "Ann,Dee")>
+    <InlineData(3, "35", "Cy,Bob")>
+    Public Sub EachOperatorFiltersAndTheSortFieldOrders(ByVal op As Integer, ByVal value As String, ByVal names As String)
+        Dim rows As String() = Nothing
+        WithDialogs(Sub() _sms.btnDatabase.PerformClick(),
+                    Sub(f)
+                        Dim dlg As frmSMSMessagesDB = CType(f, frmSMSMessagesDB)
+                        SelectContacts(dlg)
+                        GetData(dlg, "Age", op, value, If(op = 3, "Town", "Name"))
+                        rows = Grid(dlg).Select(Function(r) r.Split("|"c)(0)).ToArray()
+                        dlg.Cancel_Button.PerformClick()
+                    End Sub)
+        Assert.Equal(names.Split(","c), rows)
+    End Sub
+
+    <Fact>
+    Public Sub FilterAndFieldChoicesAreRememberedForTheNextTime()
+        Dim recalled As Object() = Nothing
+        WithDialogs(Sub() _sms.btnDatabase.PerformClick(),
+                    Sub(f)
+                        Dim dlg As frmSMSMessagesDB = CType(f, frmSMSMessagesDB)
+                        SelectContacts(dlg)
+                        GetData(dlg, "Town", 1, "Durban", "Cell")
+                        dlg.Cancel_Button.PerformClick()
+                    End Sub)
+        WithDialogs(Sub() _sms.btnDatabase.PerformClick(),
+                    Sub(f)
+                        Dim dlg As frmSMSMessagesDB = CType(f, frmSMSMessagesDB)
+                        SelectContacts(dlg)
+                        recalled = {dlg.chkFilter1.Checked, dlg.cboFilter1.Text, dlg.cboOperator1.SelectedIndex, dlg.txtFilter1.Text, dlg.cboFieldName.Text, dlg.cboFieldCompany.Text, dlg.cboFieldCellphone.Text, dlg.cboSortBy.Text, dlg.chkFilter2.Checked}
+                        dlg.Cancel_Button.PerformClick()
+                    End Sub)
+        Assert.Equal(New Object() {True, "Town", 1, "Durban", "Name", "Company", "Cell", "Cell", False}, recalled)
+        Assert.Empty(Recipients())
+    End Sub
+
+    ''' <summary>Runs a step that shows a dialog from the form's message loop, once the current handler is done.</summary>
+    Private Shared Sub Later(ByVal f As Form, ByVal action As Action)
+        f.BeginInvoke(New MethodInvoker(Sub() action()))
+    End Sub
+
+    ''' <summary>Reads the error dialog's title and message, then closes it.</summary>
+    Private Shared Function ReadErrorDialog(ByVal seen As List(Of String)) As Action(Of Form)
+        Return Sub(f)
+                   Dim dlg As frmErrorDialog = CType(f, frmErrorDialog)
+                   seen.Add(dlg.lblErrorTitle.Text)
+                   seen.Add(dlg.lblErrorMessage.Text)
+                   dlg.Cancel_Button.PerformClick()
+               End Sub
+    End Function
+
+    <Fact>
+    Public Sub AMissingChoiceIsAWarningAndNothingIsQueried()
+        Dim seen As New List(Of String)
+        Dim rowCount As Integer = -1
+        WithDialogs(Sub() _sms.btnDatabase.PerformClick(),
+                    Sub(f)
+                        Dim dlg As frmSMSMessagesDB = CType(f, frmSMSMessagesDB)
+                        SelectContacts(dlg)
+                        Pick(dlg.cboFieldName, "Name")
+                        Pick(dlg.cboFieldCompany, "Company")
+                        Later(dlg, Sub()
+                                       dlg.cmdGetData.PerformClick()
+                                       rowCount = dlg.flxContacts.Rows.Count
+                                       dlg.Cancel_Button.PerformClick()
+                                   End Sub)
+                    End Sub,
+                    ReadErrorDialog(seen))
+        Dim warning As New InvalidUserOperationException("")
+        Assert.Equal(New String() {warning.ErrorTitle, "Please select a CELLPHONE field."}, seen)
+        Assert.Equal(1, rowCount)
+        Dim entries As New clServerSetDBSMS(clServerSetDBSMS.ObberenApplication.SMSTerminal)
+        Assert.Equal("", entries("Contacts").mNameField)
+    End Sub
+
+    <Fact>
+    Public Sub AWrongPasswordShowsTheSqlErrorDialog()
+        SaveEntry("wrong")
+        Dim seen As New List(Of String)
+        Dim enabled As Boolean = True
+        WithDialogs(Sub() _sms.btnDatabase.PerformClick(),
+                    Sub(f)
+                        Dim dlg As frmSMSMessagesDB = CType(f, frmSMSMessagesDB)
+                        Later(dlg, Sub()
+                                       SelectContacts(dlg)
+                                       enabled = dlg.gbxData.Enabled
+                                       dlg.Cancel_Button.PerformClick()
+                                   End Sub)
+                    End Sub,
+                    ReadErrorDialog(seen))
+        Assert.Equal("General SQL Error", seen(0))
+        Assert.StartsWith("Login failed for user 'sa'.", seen(1))
+        Assert.False(enabled)
     End Sub
 
 End Class
