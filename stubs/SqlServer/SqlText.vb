@@ -142,7 +142,7 @@ Public Module SqlText
         Dim prev = cur(cur.Count - 1)
         Dim first = cur(0).Upper
         Dim starts = True
-        If prev.Is_("ON") OrElse prev.Is_("UNION") OrElse prev.Is_("ALL") OrElse prev.Is_("EXCEPT") OrElse prev.Is_("INTERSECT") OrElse prev.Is_("FOR") Then starts = False
+        If (prev.Is_("ON") AndAlso (t.Upper = "DELETE" OrElse t.Upper = "UPDATE")) OrElse prev.Is_("UNION") OrElse prev.Is_("ALL") OrElse prev.Is_("EXCEPT") OrElse prev.Is_("INTERSECT") OrElse prev.Is_("FOR") Then starts = False
         If t.Upper = "SELECT" AndAlso first = "INSERT" AndAlso Not cur.Any(Function(x) x.Is_("VALUES") OrElse x.Is_("SELECT")) Then starts = False
         If t.Upper = "SET" AndAlso (first = "UPDATE" OrElse prev.Is_("DELETE") OrElse prev.Is_("UPDATE")) AndAlso Not cur.Any(Function(x) x.Is_("SET")) Then starts = False
         If (t.Upper = "SET" OrElse t.Upper = "DEFAULT") AndAlso prev.Is_("ON") Then starts = False
@@ -217,7 +217,7 @@ Public Module SqlText
     i += 1
     If i < toks.Count AndAlso toks(i).Kind = TokKind.LParen Then
       Dim e = MatchParen(toks, i)
-      Dim args = String.Join(",", toks.Skip(i + 1).Take(e - i - 1).Where(Function(t) t.Kind <> TokKind.Comma).Select(Function(t) If(t.Is_("MAX"), "-1", t.Text)))
+      Dim args = String.Concat(toks.Skip(i + 1).Take(e - i - 1).Select(Function(t) If(t.Is_("MAX"), "-1", t.Text)))
       name &= "(" & args & ")"
       i = e + 1
     End If

@@ -497,6 +497,7 @@ Partial Public Class Session
   ''' <summary>Changes that leave the stored rows as they are (defaults, CHECK and FOREIGN KEY
   ''' constraints) only rewrite the table's text in SQLite's schema.</summary>
   Private Sub SetTableSql(d As TableDef)
+    NonQuery("EXPLAIN " & d.ToSql("_standin_check"))
     Dim ver = CLng(Scalar("PRAGMA schema_version"))
     NonQuery("PRAGMA writable_schema=ON")
     Try
