@@ -75,7 +75,7 @@ Public Class Server
       Dim l As New List(Of String())
       For Each line In File.ReadAllLines(CatalogFile)
         Dim p = line.Split(vbTab(0))
-        If p.Length >= 2 Then l.Add(p)
+        If p.Length >= 2 AndAlso p(0) <> "" Then l.Add(p)
       Next
       l.Sort(Function(a, b) If(a(0).ToLower = "master", -1, If(b(0).ToLower = "master", 1, 0)))
       Return l

@@ -207,6 +207,7 @@ Partial Public Class Session
         End Try
       End While
       If Not r.AtEnd Then r.U8()
+      If names.Count > 2102 Then bad = New TdsException(8003, "The incoming request has too many parameters. The server supports a maximum of 2100 parameters. Reduce the number of parameters and resend the request.")
       If bad IsNot Nothing Then
         ErrorOut(w, bad) : w.Done(&HFE, 2, 0, 0)
         Continue While

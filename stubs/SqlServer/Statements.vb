@@ -338,7 +338,21 @@ Partial Public Class Session
   Public Function LoadTable(name As String) As TableDef
     Dim sql = Scalar("SELECT sql FROM sqlite_master WHERE type = 'table' AND name = @p0 COLLATE NOCASE", name)
     If sql Is Nothing OrElse TypeOf sql Is DBNull Then Return Nothing
-    Return TableDef.Parse(SqlText.Tokenize(CStr(sql)), NewTranslator())
+    Try
+      Return TableDef.Parse(SqlText.Tokenize(CStr(sql)), NewTranslator())
+    Catch ex As TdsException
+      ' a table written in SQLite words this reader does not know (say, by the sqlite3 tool)
+      Dim d As New TableDef With {.Name = name}
+      Using cmd = Conn.CreateCommand
+        cmd.CommandText = "PRAGMA table_info(" & QuoteId(name) & ")"
+        Using rd = cmd.ExecuteReader
+          While rd.Read
+            d.Columns.Add(New ColumnDef With {.Name = rd.GetString(1), .TypeName = rd.GetString(2), .NotNull = rd.GetInt64(3) <> 0, .IsPk = rd.GetInt64(5) <> 0})
+          End While
+        End Using
+      End Using
+      Return d
+    End Try
   End Function
 
   Private Function TableNames(Optional type As String = "table") As List(Of String)
