@@ -59,6 +59,7 @@ Partial Public Class Session
         Dim valTok = part(0)
         If part.Count >= 3 AndAlso part(1).Kind = TokKind.Op AndAlso part(1).Text = "=" Then key = part(0).Text.ToLowerInvariant : valTok = part(2)
         Dim v As Object = If(valTok.Kind = TokKind.Var, prm(valTok.Text.ToLowerInvariant), CObj(valTok.Text))
+        If valTok.Kind = TokKind.Num Then v = If(valTok.Text.Contains("."), CObj(Double.Parse(valTok.Text, Inv)), CObj(Long.Parse(valTok.Text, Inv)))
         If valTok.Is_("NULL") Then v = DBNull.Value
         args.Add(New KeyValuePair(Of String, Object)(key, v))
       Next

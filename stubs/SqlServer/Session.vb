@@ -329,6 +329,7 @@ Partial Public Class Session
       Dim tc = after("NOT NULL constraint failed:").Split("."c)
       Return New TdsException(515, "Cannot insert the value NULL into column '" & tc(tc.Length - 1) & "', table '" & Database & ".dbo." & tc(0) & "'; column does not allow nulls.")
     End If
+    If m.Contains("Insufficient parameters") Then Return New TdsException(137, "Must declare the scalar variable.", 15)
     If m.Contains("values were supplied") OrElse m.Contains("values for") Then Return New TdsException(213, "Column name or number of supplied values does not match table definition.")
     If m.Contains("already exists") Then Return New TdsException(2714, "There is already an object named '" & detail & "' in the database.")
     If m.Contains("syntax error") Then Return New TdsException(102, "Incorrect syntax: " & detail, 15)
@@ -340,7 +341,7 @@ Partial Public Class Session
   Private Function UniqueKeyName(table As String, cols As List(Of String)) As String()
     Try
       Using cmd = Conn.CreateCommand
-        cmd.CommandText = "SELECT name FROM sqlite_master WHERE type = 'index' AND sql IS NOT NULL AND tbl_name = @p0"
+        cmd.CommandText = "SELECT name FROM sqlite_master WHERE type = 'index' AND sql LIKE 'CREATE UNIQUE%' AND tbl_name = @p0"
         cmd.Parameters.Add(New SqliteParameter("@p0", table))
         Dim names As New List(Of String)
         Using rd = cmd.ExecuteReader
