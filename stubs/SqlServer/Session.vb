@@ -324,6 +324,7 @@ Partial Public Class Session
       Return New TdsException(2627, "Violation of " & If(key(1) = "PK", "PRIMARY KEY", "UNIQUE KEY") & " constraint '" & key(0) & "'. Cannot insert duplicate key in object 'dbo." & table & "'.", 14)
     End If
     If m.Contains("FOREIGN KEY constraint failed") Then Return New TdsException(547, "The statement conflicted with a FOREIGN KEY or REFERENCE constraint in database """ & Database & """.")
+    If m.Contains("CHECK constraint failed: " & ColumnDef.LengthCheck) Then Return New TdsException(8152, "String or binary data would be truncated.")
     If m.Contains("CHECK constraint failed:") Then Return New TdsException(547, "The statement conflicted with the CHECK constraint """ & after("CHECK constraint failed:") & """ in database """ & Database & """.")
     If m.Contains("NOT NULL constraint failed:") Then
       Dim tc = after("NOT NULL constraint failed:").Split("."c)

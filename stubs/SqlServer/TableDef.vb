@@ -16,6 +16,7 @@ Public Class ColumnDef
   Public IsUnique As Boolean
   Public Collate As String
   Public Extra As New List(Of String)
+  Public Const LengthCheck As String = "__length__"
 
   Public ReadOnly Property IsText As Boolean
     Get
@@ -49,6 +50,11 @@ Public Class ColumnDef
     For Each x In Extra
       sb.Append(" ").Append(x)
     Next
+    ' SQL Server refuses text longer than the column (8152); SQLite keeps it unless checked
+    Dim size = 0
+    If IsText AndAlso TypeName.Contains("(") AndAlso Integer.TryParse(TypeName.Substring(TypeName.IndexOf("("c) + 1).TrimEnd(")"c), size) AndAlso size > 0 Then
+      sb.Append(" CONSTRAINT ").Append(QuoteId(LengthCheck & Name)).Append(" CHECK (length(").Append(QuoteId(Name)).Append(") <= ").Append(size).Append(")")
+    End If
     Return sb.ToString
   End Function
 End Class
@@ -142,7 +148,9 @@ Public Class TableDef
     Dim pendingName As String = Nothing
     While i < item.Count
       Dim t = item(i)
-      If t.Is_("CONSTRAINT") Then
+      If t.Is_("CONSTRAINT") AndAlso item(i + 1).Text.StartsWith(ColumnDef.LengthCheck) Then
+        i = MatchParen(item, i + 3) + 1 : Continue While
+      ElseIf t.Is_("CONSTRAINT") Then
         pendingName = item(i + 1).Text : i += 2 : Continue While
       ElseIf t.Is_("IDENTITY") Then
         c.Identity = True : i += 1
