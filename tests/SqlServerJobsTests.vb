@@ -223,7 +223,7 @@ Public Class SmsDatabaseImportTests
                         GetData(dlg, "Town", 0, "Cape Town", "Name")
                         rows = Grid(dlg)
                         dlg.chkSelectAll.Checked = True
-                        ticks = {CBool(dlg.flxContacts(1, 0)), CBool(dlg.flxContacts(2, 0))}
+                        ticks = Enumerable.Range(1, rows.Length).Select(Function(r) CBool(dlg.flxContacts(r, 0))).ToArray()
                         dlg.OK_Button.PerformClick()
                     End Sub)
         Assert.Equal({"Age", "Cell", "Company", "ID", "Name", "Town"}, columns)
@@ -273,11 +273,6 @@ Public Class SmsDatabaseImportTests
         Assert.Empty(Recipients())
     End Sub
 
-    ''' <summary>Runs a step that shows a dialog from the form's message loop, once the current handler is done.</summary>
-    Private Shared Sub Later(ByVal f As Form, ByVal action As Action)
-        f.BeginInvoke(New MethodInvoker(Sub() action()))
-    End Sub
-
     ''' <summary>Reads the error dialog's title and message, then closes it.</summary>
     Private Shared Function ReadErrorDialog(ByVal seen As List(Of String)) As Action(Of Form)
         Return Sub(f)
@@ -298,11 +293,9 @@ Public Class SmsDatabaseImportTests
                         SelectContacts(dlg)
                         Pick(dlg.cboFieldName, "Name")
                         Pick(dlg.cboFieldCompany, "Company")
-                        Later(dlg, Sub()
-                                       dlg.cmdGetData.PerformClick()
-                                       rowCount = dlg.flxContacts.Rows.Count
-                                       dlg.Cancel_Button.PerformClick()
-                                   End Sub)
+                        dlg.cmdGetData.PerformClick()
+                        rowCount = dlg.flxContacts.Rows.Count
+                        dlg.Cancel_Button.PerformClick()
                     End Sub,
                     ReadErrorDialog(seen))
         Dim warning As New InvalidUserOperationException("")
@@ -320,11 +313,9 @@ Public Class SmsDatabaseImportTests
         WithDialogs(Sub() _sms.btnDatabase.PerformClick(),
                     Sub(f)
                         Dim dlg As frmSMSMessagesDB = CType(f, frmSMSMessagesDB)
-                        Later(dlg, Sub()
-                                       SelectContacts(dlg)
-                                       enabled = dlg.gbxData.Enabled
-                                       dlg.Cancel_Button.PerformClick()
-                                   End Sub)
+                        SelectContacts(dlg)
+                        enabled = dlg.gbxData.Enabled
+                        dlg.Cancel_Button.PerformClick()
                     End Sub,
                     ReadErrorDialog(seen))
         Assert.Equal("General SQL Error", seen(0))
