@@ -323,4 +323,33 @@ Public Class SmsDatabaseImportTests
         Assert.False(enabled)
     End Sub
 
+    <Theory>
+    <InlineData("INSERT INTO tblKeys VALUES (1, 'b')", "Item Already Exists")>
+    <InlineData("INSERT INTO tblKeys VALUES (2, 'A')", "Item / Account / Invoice Number Already Exists")>
+    <InlineData("DELETE FROM tblKeys", "Invalid Delete Operation has Occurred")>
+    <InlineData("SELECT * FROM tblNotThere", "Invalid Object Name")>
+    <InlineData("INSERT INTO tblKeys VALUES (3, 'abcdefghijk')", "Text Exceeds Maximum Length")>
+    <InlineData("RESTORE HEADERONLY FROM DISK = 'C:\NotThere.palbk'", "Cannot Access Backup / Restore Device")>
+    Public Sub ServerErrorsGetTheirOwnAdviceInTheErrorDialog(ByVal sql As String, ByVal title As String)
+        Dim db As String = Contacts & "Err"
+        Dim failure As SqlException
+        Using cn As New SqlConnection(Server & "master")
+            cn.Open()
+            If CInt(New SqlCommand("SELECT COUNT(*) FROM sys.databases WHERE name = '" & db & "'", cn).ExecuteScalar()) = 0 Then
+                Call New SqlCommand("CREATE DATABASE " & db, cn).ExecuteNonQuery()
+                cn.ChangeDatabase(db)
+                Call New SqlCommand("CREATE TABLE tblKeys (intID INT NOT NULL CONSTRAINT PK_tblKeys PRIMARY KEY, strCode NVARCHAR(10) NOT NULL) " &
+                                    "CREATE UNIQUE INDEX IX_tblKeys_Code ON tblKeys (strCode) " &
+                                    "CREATE TABLE tblLines (intKey INT NOT NULL CONSTRAINT FK_tblLines_tblKeys REFERENCES tblKeys (intID)) " &
+                                    "INSERT INTO tblKeys VALUES (1, 'a') INSERT INTO tblLines VALUES (1)", cn).ExecuteNonQuery()
+            End If
+            cn.ChangeDatabase(db)
+            failure = Assert.Throws(Of SqlException)(Function() New SqlCommand(sql, cn).ExecuteNonQuery())
+        End Using
+        Dim seen As New List(Of String)
+        Dim owner As Form = _sms
+        WithDialogs(Sub() mSystemVariables.ErrorDialog.Show(failure, owner), ReadErrorDialog(seen))
+        Assert.Equal(title, seen(0))
+    End Sub
+
 End Class
