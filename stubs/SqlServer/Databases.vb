@@ -77,7 +77,7 @@ Partial Public Class Session
                 Return Nothing
               End Function
     Dim n = name.ToLowerInvariant
-    If n.StartsWith("dbo.") Then n = n.Substring(4)
+    n = n.Substring(n.LastIndexOf("."c) + 1).Trim("["c, "]"c)
     Select Case n
       Case "sp_helpfile"
         Dim file = Srv.DatabaseFile(Database)
@@ -95,6 +95,19 @@ Partial Public Class Session
       Case "sp_attach_db"
         Dim db = CStr(arg("@dbname", 0))
         CreateDatabase(SqlText.Tokenize("CREATE DATABASE " & QuoteId(db) & " ON (FILENAME = " & QuoteStr(CStr(arg("@filename1", 1))) & ") FOR ATTACH"), New Dictionary(Of String, Object))
+      Case "sp_rename"
+        ' 'table.column' with COLUMN, or a table's name
+        Dim obj = CStr(arg("@objname", 0)).Replace("[", "").Replace("]", "")
+        Dim newName = CStr(arg("@newname", 1))
+        Dim kind = If(TryCast(arg("@objtype", 2), String), "")
+        Dim parts = obj.Split("."c).Where(Function(p) Not p.Equals("dbo", StringComparison.OrdinalIgnoreCase)).ToArray
+        If kind.Equals("COLUMN", StringComparison.OrdinalIgnoreCase) Then
+          NonQuery("ALTER TABLE " & QuoteId(parts(0)) & " RENAME COLUMN " & QuoteId(parts(1)) & " TO " & QuoteId(newName))
+        Else
+          If LoadTable(parts.Last) Is Nothing Then Throw New TdsException(15248, "Either the parameter @objname is ambiguous or the claimed @objtype (" & kind & ") is wrong.", 11)
+          NonQuery("ALTER TABLE " & QuoteId(parts.Last) & " RENAME TO " & QuoteId(newName))
+        End If
+      Case "sp_addextendedproperty", "sp_updateextendedproperty", "sp_dropextendedproperty"
       Case "sp_executesql"
         Dim prm As New Dictionary(Of String, Object)
         For Each a In args.Skip(2)

@@ -58,6 +58,7 @@ Partial Public Class Session
       Case "TRUNCATE"
         Dim nameToks = st.Skip(2).Where(Function(t) t.IsName).ToList
         NonQuery("DELETE FROM " & QuoteId(nameToks.Last.Text))
+        If CLng(Scalar("SELECT COUNT(*) FROM sqlite_master WHERE name = 'sqlite_sequence'")) > 0 Then NonQuery("DELETE FROM sqlite_sequence WHERE name = @p0", nameToks.Last.Text)
         Return New Outcome
       Case "SET"
         If w2 IsNot Nothing AndAlso w2.Is_("NOCOUNT") Then NoCount = st(2).Is_("ON")
