@@ -188,8 +188,8 @@ Partial Public Class Session
       Case "CHAR", "VARCHAR", "NCHAR", "NVARCHAR", "TEXT", "NTEXT", "XML", "SYSNAME" : want = "nvarchar"
       Case "BINARY", "VARBINARY", "IMAGE", "BLOB" : want = "varbinary"
     End Select
-    If want = "int" AndAlso Not AllFit(rows, i, Function(v) Convert.ToInt64(v) >= Integer.MinValue AndAlso Convert.ToInt64(v) <= Integer.MaxValue) Then want = If(AllFit(rows, i, Function(v) Convert.ToInt64(v)), "bigint", Nothing)
-    If want IsNot Nothing AndAlso Not AllFit(rows, i, Function(v) Convert_(want, v, c.Scale)) Then want = Nothing
+    If want IsNot Nothing AndAlso Not AllFit(rows, i, Function(v) Convert_(want, v, c.Scale) IsNot Nothing) Then want = Nothing
+    If want = "int" AndAlso Not AllFit(rows, i, Function(v) CLng(Convert_(want, v, 0)) >= Integer.MinValue AndAlso CLng(Convert_(want, v, 0)) <= Integer.MaxValue) Then want = "bigint"
     If want Is Nothing Then
       Dim vals = rows.Select(Function(r) r(i)).Where(Function(v) Not (TypeOf v Is DBNull)).ToList
       If vals.Count = 0 Then
@@ -220,12 +220,11 @@ Partial Public Class Session
     Return c
   End Function
 
-  Private Shared Function AllFit(rows As List(Of Object()), i As Integer, f As Func(Of Object, Object)) As Boolean
+  Private Shared Function AllFit(rows As List(Of Object()), i As Integer, f As Func(Of Object, Boolean)) As Boolean
     Try
       For Each r In rows
         If TypeOf r(i) Is DBNull Then Continue For
-        Dim x = f(r(i))
-        If TypeOf x Is Boolean AndAlso Not CBool(x) AndAlso Not (TypeOf r(i) Is Boolean) Then Return False
+        If Not f(r(i)) Then Return False
       Next
       Return True
     Catch
