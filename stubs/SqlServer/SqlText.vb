@@ -129,10 +129,22 @@ Public Module SqlText
     Dim cur As New List(Of Tok)
     Dim depth = 0
     Dim ifBody = False
+    Dim block = 0 ' BEGIN ... END of an IF
+    Dim cases = 0
     For i = 0 To toks.Count - 1
       Dim t = toks(i)
       If t.Kind = TokKind.LParen Then depth += 1
       If t.Kind = TokKind.RParen Then depth -= 1
+      Dim inBlock = block > 0
+      If cur.Count > 0 AndAlso cur(0).Is_("IF") Then
+        If t.Is_("BEGIN") AndAlso Not (i + 1 < toks.Count AndAlso (toks(i + 1).Is_("TRAN") OrElse toks(i + 1).Is_("TRANSACTION"))) Then block += 1
+        If t.Is_("CASE") Then cases += 1
+        If t.Is_("END") Then
+          If cases > 0 Then cases -= 1 Else block -= 1
+        End If
+        If t.Is_("ELSE") AndAlso block = 0 AndAlso cases = 0 Then ifBody = False
+      End If
+      If inBlock Then cur.Add(t) : Continue For
       If depth = 0 AndAlso t.Kind = TokKind.Semi Then
         If cur.Count > 0 Then result.Add(cur)
         cur = New List(Of Tok) : ifBody = False

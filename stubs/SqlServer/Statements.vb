@@ -322,15 +322,39 @@ Partial Public Class Session
     For k = 1 To st.Count - 1
       If st(k).Kind = TokKind.LParen Then depth += 1
       If st(k).Kind = TokKind.RParen Then depth -= 1
-      If depth = 0 AndAlso k > 1 AndAlso st(k).Kind = TokKind.Word AndAlso {"SELECT", "INSERT", "UPDATE", "DELETE", "CREATE", "ALTER", "DROP", "EXEC", "EXECUTE", "PRINT", "SET", "BEGIN", "USE", "TRUNCATE"}.Contains(st(k).Upper) Then bodyAt = k : Exit For
+      If depth = 0 AndAlso k > 1 AndAlso st(k).Kind = TokKind.Word AndAlso {"SELECT", "INSERT", "UPDATE", "DELETE", "CREATE", "ALTER", "DROP", "EXEC", "EXECUTE", "IF", "PRINT", "SET", "BEGIN", "USE", "TRUNCATE"}.Contains(st(k).Upper) Then bodyAt = k : Exit For
     Next
     If bodyAt < 0 Then Throw New TdsException(102, "Incorrect syntax near 'IF'.", 15)
-    If st(bodyAt).Is_("BEGIN") Then Throw New TdsException(156, "IF ... BEGIN ... END blocks are not supported by this server.", 15)
+    ' the ELSE that belongs to this IF: outside brackets, BEGIN ... END and CASE ... END
+    Dim elseAt = st.Count
+    Dim block = 0, cases = 0
+    depth = 0
+    For k = bodyAt To st.Count - 1
+      If st(k).Kind = TokKind.LParen Then depth += 1
+      If st(k).Kind = TokKind.RParen Then depth -= 1
+      If st(k).Is_("BEGIN") AndAlso Not (k + 1 < st.Count AndAlso (st(k + 1).Is_("TRAN") OrElse st(k + 1).Is_("TRANSACTION"))) Then block += 1
+      If st(k).Is_("CASE") Then cases += 1
+      If st(k).Is_("END") Then
+        If cases > 0 Then cases -= 1 Else block -= 1
+      End If
+      If st(k).Is_("ELSE") AndAlso depth = 0 AndAlso block = 0 AndAlso cases = 0 Then elseAt = k : Exit For
+    Next
     Dim cond = Lowered(NewTranslator(), st, 1, bodyAt - 1)
+    Dim yes As Boolean
     Using cmd = Command("SELECT CASE WHEN " & cond & " THEN 1 ELSE 0 END", prm)
-      If CLng(cmd.ExecuteScalar) = 1 Then Return ExecStatement(st.Skip(bodyAt).ToList, prm, w)
+      yes = CLng(cmd.ExecuteScalar) = 1
     End Using
-    Return New Outcome
+    Dim body = If(yes, st.Skip(bodyAt).Take(elseAt - bodyAt).ToList, st.Skip(elseAt + 1).ToList)
+    If body.Count = 0 Then Return New Outcome
+    If Not (body(0).Is_("BEGIN") AndAlso body.Last.Is_("END")) Then Return ExecStatement(body, prm, w)
+    ' BEGIN ... END: each statement in turn
+    Dim o As New Outcome
+    Dim inner = SqlText.SplitStatements(body.Skip(1).Take(body.Count - 2).ToList)
+    For n = 0 To inner.Count - 1
+      If n > 0 Then w.Done(&HFF, If(o.HasCount AndAlso Not NoCount, &H11, &H1), o.CurCmd, o.Count)
+      o = ExecStatement(inner(n), prm, w)
+    Next
+    Return o
   End Function
 
   ' ------------------------------------------------------------------ tables
