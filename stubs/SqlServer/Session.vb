@@ -69,7 +69,6 @@ Partial Public Class Session
 
   Private Sub Prelogin()
     ' VERSION, ENCRYPTION (2 = not supported, so no TLS), INSTOPT, MARS
-    Dim opts = New Byte() {0, 1, 1, 1, 2, 3}
     Dim w As New TdsWriter
     Dim lens = New Integer() {6, 1, 1, 1}
     Dim off = 4 * 5 + 1
