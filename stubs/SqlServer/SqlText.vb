@@ -161,7 +161,7 @@ Public Module SqlText
         If first = "BEGIN" AndAlso cur.Count = 1 AndAlso (t.Upper = "TRAN" OrElse t.Upper = "TRANSACTION") Then starts = False
         If first = "IF" AndAlso Not ifBody Then starts = False : ifBody = True
         If t.Upper = "EXEC" AndAlso first = "INSERT" Then starts = False
-        If first = "ALTER" AndAlso (t.Upper = "DROP" OrElse t.Upper = "ALTER") AndAlso cur.Count >= 3 AndAlso cur(1).Is_("TABLE") Then starts = False
+        If first = "ALTER" AndAlso (t.Upper = "DROP" OrElse t.Upper = "ALTER") AndAlso cur.Count >= 3 AndAlso cur(1).Is_("TABLE") AndAlso Not (i + 1 < toks.Count AndAlso (toks(i + 1).Is_("TABLE") OrElse toks(i + 1).Is_("VIEW") OrElse toks(i + 1).Is_("INDEX"))) Then starts = False
         If first = "CREATE" AndAlso t.Upper = "SELECT" AndAlso cur.Any(Function(x) x.Is_("VIEW")) Then starts = False
         If first = "GRANT" OrElse first = "DENY" OrElse first = "REVOKE" Then starts = False
         If starts Then
