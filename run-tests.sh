@@ -26,7 +26,7 @@ done
 
 RUNNER=$(ls -d ~/.nuget/packages/xunit.runner.console/2.9.3/tools/net48/xunit.console.exe)
 OUT=$(mktemp)
-mono "$RUNNER" bin/tests/Tests.dll -noshadow "$@" 2>&1 | tee "$OUT"
+mono "$RUNNER" bin/tests/Tests.dll -noshadow "$@" 2>&1 | grep --line-buffered -v "^ALSA lib" | tee "$OUT"
 line=$(grep -E "=== TEST EXECUTION SUMMARY ===" -A 5 "$OUT" | grep -E "Total: " | tail -1)
 total=$(echo "$line" | sed -E 's/.*Total: ([0-9]+).*/\1/')
 failed=$(echo "$line" | sed -E 's/.*Failed: ([0-9]+).*/\1/')
