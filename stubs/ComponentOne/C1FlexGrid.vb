@@ -55,6 +55,8 @@ Namespace Global.C1.Win.C1FlexGrid
             End With
             AddHandler _view.CellValueChanged, AddressOf View_CellValueChanged
             AddHandler _view.CurrentCellDirtyStateChanged, AddressOf View_CurrentCellDirtyStateChanged
+            AddHandler _view.CellContentClick, AddressOf View_CheckBoxToggled
+            AddHandler _view.KeyUp, AddressOf View_CheckBoxToggled
             AddHandler _view.CurrentCellChanged, AddressOf View_CurrentCellChanged
             AddHandler _view.DataError, AddressOf View_DataError
             AddHandler _view.RowsRemoved, AddressOf View_RowsRemoved
@@ -500,6 +502,12 @@ Namespace Global.C1.Win.C1FlexGrid
             If _view.IsCurrentCellDirty AndAlso TypeOf _view.CurrentCell Is DataGridViewCheckBoxCell Then
                 _view.CommitEdit(DataGridViewDataErrorContexts.Commit)
             End If
+        End Sub
+
+        ' Mono toggles a check box (click or Space) without marking the cell dirty; the tick counts here.
+        Private Sub View_CheckBoxToggled(ByVal sender As Object, ByVal e As EventArgs)
+            Dim cell As DataGridViewCheckBoxCell = TryCast(_view.CurrentCell, DataGridViewCheckBoxCell)
+            If cell IsNot Nothing AndAlso cell.EditingCellValueChanged Then _view.CommitEdit(DataGridViewDataErrorContexts.Commit)
         End Sub
 
         ' With AllowDelete, a row picked by its header is deleted with the Delete key.
