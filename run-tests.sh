@@ -24,7 +24,8 @@ for port in 1433 8731; do
   for i in $(seq 100); do (exec 5<>/dev/tcp/127.0.0.1/$port) 2>/dev/null && break; sleep 0.2; done
 done
 
-RUNNER=$(ls -d ~/.nuget/packages/xunit.runner.console/2.9.3/tools/net48/xunit.console.exe)
+PKGS=$(dotnet nuget locals global-packages -l | sed "s/^global-packages: //")
+RUNNER="$PKGS/xunit.runner.console/2.9.3/tools/net48/xunit.console.exe"
 OUT=$(mktemp)
 mono "$RUNNER" bin/tests/Tests.dll -noshadow "$@" 2>&1 | grep --line-buffered -v "^ALSA lib" | tee "$OUT"
 line=$(grep -E "=== TEST EXECUTION SUMMARY ===" -A 5 "$OUT" | grep -E "Total: " | tail -1)
