@@ -107,16 +107,15 @@ Public Class DatabaseLibraryTests
         Next
     End Sub
 
-    <Fact>
-    Public Sub RestoreSampleDB2011ThenUpgradeDBBringsEachEditionToTheCurrentVersion()
-        Dim samples = {New With {.Sample = App.Individual2011_SampleDataOnly, .Ed = App.Individual2012, .Old = 57, .Ver = 58},
-                       New With {.Sample = App.Business2011_SampleDataOnly, .Ed = App.Business2012, .Old = 57, .Ver = 58},
-                       New With {.Sample = App.Enterprise2011_SampleDataOnly, .Ed = App.Enterprise2012, .Old = 1030, .Ver = 1043},
-                       New With {.Sample = App.RemoteSalesTerminal2011_SampleDataOnly, .Ed = App.RemoteSalesTerminal2012, .Old = 100009, .Ver = 100010}}
-        For Each s In samples
+    ''' <summary>
+    ''' Restores each older sample, checks its year's version, and upgrades it with its 2012
+    ''' edition to the current version.
+    ''' </summary>
+    Private Shared Sub RestoreThenUpgrade(ByVal Year As String, ByVal Restore As Action(Of clDBOpts), ByVal ParamArray Samples() As (Sample As App, Ed As App, Old As Integer, Ver As Integer))
+        For Each s In Samples
             Using cn As SqlConnection = Open()
-                Call New clDBOpts(cn, s.Sample).RestoreSampleDB2011()
-                Assert.EndsWith("2011", cn.Database)
+                Restore(New clDBOpts(cn, s.Sample))
+                Assert.EndsWith(Year, cn.Database)
                 AssertVersion(cn, s.Old)
                 Call New clDBOpts(cn, s.Ed).UpgradeDB(s.Ver)
                 AssertVersion(cn, s.Ver)
@@ -125,19 +124,20 @@ Public Class DatabaseLibraryTests
     End Sub
 
     <Fact>
+    Public Sub RestoreSampleDB2011ThenUpgradeDBBringsEachEditionToTheCurrentVersion()
+        RestoreThenUpgrade("2011", Sub(db) db.RestoreSampleDB2011(),
+                           (App.Individual2011_SampleDataOnly, App.Individual2012, 57, 58),
+                           (App.Business2011_SampleDataOnly, App.Business2012, 57, 58),
+                           (App.Enterprise2011_SampleDataOnly, App.Enterprise2012, 1030, 1043),
+                           (App.RemoteSalesTerminal2011_SampleDataOnly, App.RemoteSalesTerminal2012, 100009, 100010))
+    End Sub
+
+    <Fact>
     Public Sub RestoreSampleDB2010ThenUpgradeDBBringsEachEditionToTheCurrentVersion()
-        Dim samples = {New With {.Sample = App.Individual2010_SampleDataOnly, .Ed = App.Individual2012, .Old = 48, .Ver = 58},
-                       New With {.Sample = App.Business2010_SampleDataOnly, .Ed = App.Business2012, .Old = 48, .Ver = 58},
-                       New With {.Sample = App.RemoteSalesTerminal2010_SampleDataOnly, .Ed = App.RemoteSalesTerminal2012, .Old = 100001, .Ver = 100010}}
-        For Each s In samples
-            Using cn As SqlConnection = Open()
-                Call New clDBOpts(cn, s.Sample).RestoreSampleDB2010()
-                Assert.EndsWith("2010", cn.Database)
-                AssertVersion(cn, s.Old)
-                Call New clDBOpts(cn, s.Ed).UpgradeDB(s.Ver)
-                AssertVersion(cn, s.Ver)
-            End Using
-        Next
+        RestoreThenUpgrade("2010", Sub(db) db.RestoreSampleDB2010(),
+                           (App.Individual2010_SampleDataOnly, App.Individual2012, 48, 58),
+                           (App.Business2010_SampleDataOnly, App.Business2012, 48, 58),
+                           (App.RemoteSalesTerminal2010_SampleDataOnly, App.RemoteSalesTerminal2012, 100001, 100010))
     End Sub
 
     <Fact>
@@ -267,17 +267,9 @@ Public Class DatabaseLibraryTests
 
     <Fact>
     Public Sub ExampleMakesACompanyAndReadsAUsersSettingsBackFromItsRestoredCopy()
-        Dim exe As String = Path.GetFullPath(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "..", "ObberenExample.exe"))
-        Dim psi As New Diagnostics.ProcessStartInfo("mono", """" & exe & """ company 127.0.0.1,1433 sa StandIn.sa1 Example" & Run)
-        psi.UseShellExecute = False
-        psi.RedirectStandardOutput = True
-        psi.EnvironmentVariables("MONO_IOMAP") = "all"
-        Using p As Diagnostics.Process = Diagnostics.Process.Start(psi)
-            Dim output As String = p.StandardOutput.ReadToEnd()
-            p.WaitForExit()
-            Assert.Contains("Company paldbExample" & Run & " made with 12 accounts", output)
-            Assert.Contains("days for customer ageing 45, read back as written: True", output)
-        End Using
+        Dim output As String = SettingsTests.RunExample("company 127.0.0.1,1433 sa StandIn.sa1 Example" & Run)
+        Assert.Contains("Company paldbExample" & Run & " made with 12 accounts", output)
+        Assert.Contains("days for customer ageing 45, read back as written: True", output)
     End Sub
 
     ' ---- the rules the jobs rest on ----

@@ -330,12 +330,11 @@ Public Class SettingsTests
     <Fact>
     Public Sub ExamplePrintsWhatItWroteAndReadBack()
         Fresh("SMSServSet12.xml", "SMSDBServSet12.xml")
-        Dim sExe As String = Path.GetFullPath(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "..", "ObberenExample.exe"))
-        Dim sSMS As String = RunExample(sExe, "sms gwuser gwpass1")
+        Dim sSMS As String = RunExample("sms gwuser gwpass1")
         Assert.Contains("Wrote the SMS gateway account of user gwuser.", sSMS)
         Assert.Contains("SMS gateway account: user ""gwuser"", password of 7 characters, last reply ID 0", sSMS)
         Assert.Contains("read back as written: True", sSMS)
-        Dim sDB As String = RunExample(sExe, "db Customers 127.0.0.1 CRM tblContacts sa dbpass 1500")
+        Dim sDB As String = RunExample("db Customers 127.0.0.1 CRM tblContacts sa dbpass 1500")
         Assert.Contains("Database connection entries: 1", sDB)
         Assert.Contains("Customers: server 127.0.0.1,1500, database CRM, table tblContacts, user ""sa"", password of 6 characters", sDB)
         Assert.Contains("read back as written: True", sDB)
@@ -344,8 +343,10 @@ Public Class SettingsTests
         Assert.Equal("dbpass", oRead("Customers").Password)
     End Sub
 
-    Private Shared Function RunExample(ByVal Exe As String, ByVal Args As String) As String
-        Dim psi As New Diagnostics.ProcessStartInfo("mono", """" & Exe & """ " & Args)
+    ''' <summary>Runs the example, bin/ObberenExample.exe, under Mono as a user would; it must end well.</summary>
+    Friend Shared Function RunExample(ByVal Args As String) As String
+        Dim sExe As String = Path.GetFullPath(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "..", "ObberenExample.exe"))
+        Dim psi As New Diagnostics.ProcessStartInfo("mono", """" & sExe & """ " & Args)
         psi.UseShellExecute = False
         psi.RedirectStandardOutput = True
         psi.EnvironmentVariables("MONO_IOMAP") = "all"
