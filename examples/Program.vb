@@ -48,12 +48,13 @@ Module Program
                     oUser.DaysCustAged = 45
                     oUser.SaveSettingsOnAppClose()
                     Dim sCopy As String = clDBOpts.DatabasePrefix & args(4) & "Copy"
-                    oDB.BackupCurrent("C:\" & args(4) & ".palbk")
-                    oDB.RestoreDBAsNew("C:\" & args(4) & ".palbk", sCopy)
+                    Dim sBackup As String = "C:\" & args(4) & ".palbk"
+                    oDB.BackupCurrent(sBackup)
+                    oDB.RestoreDBAsNew(sBackup, sCopy)
                     cn.ChangeDatabase(sCopy)
                     Console.WriteLine("Company " & clDBOpts.DatabasePrefix & args(4) & " made with " & _
                                       New SqlClient.SqlCommand("SELECT COUNT(*) FROM tblAccounts", cn).ExecuteScalar() & _
-                                      " accounts, backed up to C:\" & args(4) & ".palbk and restored as " & sCopy & ".")
+                                      " accounts, backed up to " & sBackup & " and restored as " & sCopy & ".")
                     Dim oUserRead As New clUserSet(cn, False, "admin")
                     Console.WriteLine("  user admin's settings in " & sCopy & ": days for customer ageing " & oUserRead.DaysCustAged & _
                                       ", read back as written: " & (oUserRead.DaysCustAged = 45))
