@@ -54,7 +54,7 @@ Namespace Global.C1.Win.C1FlexGrid
                 .BackgroundColor = SystemColors.Window
             End With
             AddHandler _view.CellValueChanged, AddressOf View_CellValueChanged
-            AddHandler _view.CurrentCellDirtyStateChanged, AddressOf View_CurrentCellDirtyStateChanged
+            AddHandler _view.CurrentCellDirtyStateChanged, AddressOf View_CheckBoxToggled
             AddHandler _view.CellContentClick, AddressOf View_CheckBoxToggled
             AddHandler _view.KeyUp, AddressOf View_CheckBoxToggled
             AddHandler _view.CurrentCellChanged, AddressOf View_CurrentCellChanged
@@ -497,14 +497,8 @@ Namespace Global.C1.Win.C1FlexGrid
             If Not _setting Then RaiseEvent GridChanged(Me, New GridChangedEventArgs)
         End Sub
 
-        ' A ticked check box counts at once, not when the cell is left.
-        Private Sub View_CurrentCellDirtyStateChanged(ByVal sender As Object, ByVal e As EventArgs)
-            If _view.IsCurrentCellDirty AndAlso TypeOf _view.CurrentCell Is DataGridViewCheckBoxCell Then
-                _view.CommitEdit(DataGridViewDataErrorContexts.Commit)
-            End If
-        End Sub
-
-        ' Mono toggles a check box (click or Space) without marking the cell dirty; the tick counts here.
+        ' A ticked check box counts at once, not when the cell is left. Mono toggles one (click or
+        ' Space) without marking the cell dirty, so the click and the key count here too.
         Private Sub View_CheckBoxToggled(ByVal sender As Object, ByVal e As EventArgs)
             Dim cell As DataGridViewCheckBoxCell = TryCast(_view.CurrentCell, DataGridViewCheckBoxCell)
             If cell IsNot Nothing AndAlso cell.EditingCellValueChanged Then _view.CommitEdit(DataGridViewDataErrorContexts.Commit)
