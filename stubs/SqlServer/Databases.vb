@@ -223,7 +223,6 @@ Partial Public Class Session
     Dim opts = Options(st, prm)
     Dim bytes As Byte() = Nothing
     Dim h = ReadBackup(file, Opt(opts, "PASSWORD"), bytes)
-    Dim inv = Globalization.CultureInfo.InvariantCulture
     Dim kind = st(1).Upper
     Select Case kind
       Case "HEADERONLY"

@@ -33,7 +33,6 @@ Public Class Server
   Private ReadOnly CatalogFile As String
   Private ReadOnly LoginsFile As String
   Public Const DefaultSaPassword As String = "StandIn.sa1"
-  Private NextSpid As Integer = 51
 
   Sub New(folder As String)
     DataFolder = folder
@@ -53,12 +52,6 @@ Public Class Server
     If DatabaseFile("master") Is Nothing Then Register("master", Path.Combine(folder, "master.mdf"))
     If Not File.Exists(DatabaseFile("master")) Then Mono.Data.Sqlite.SqliteConnection.CreateFile(DatabaseFile("master"))
   End Sub
-
-  Public Function NewSpid() As Integer
-    SyncLock Lock
-      NextSpid += 1 : Return NextSpid
-    End SyncLock
-  End Function
 
   Public Function CheckLogin(user As String, password As String) As Boolean
     For Each line In File.ReadAllLines(LoginsFile)

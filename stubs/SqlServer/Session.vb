@@ -96,7 +96,6 @@ Partial Public Class Session
     Dim db = str(68)
     If db = "" Then db = "master"
     Dim w As New TdsWriter
-    PacketSize = Math.Min(PacketSize, 32767)
     If Not Srv.CheckLogin(user, password) Then
       w.Message(True, 18456, 14, "Login failed for user '" & user & "'.", Environment.MachineName)
       w.Done(&HFD, 2, 0, 0)
@@ -153,11 +152,6 @@ Partial Public Class Session
     Database = Srv.CanonicalName(name)
     NonQuery("PRAGMA busy_timeout=15000")
     NonQuery("PRAGMA foreign_keys=ON")
-  End Sub
-
-  Public Sub CloseDatabase()
-    If Conn IsNot Nothing Then Conn.Dispose()
-    Conn = Nothing
   End Sub
 
   Public Function NonQuery(sql As String, ParamArray p As Object()) As Integer

@@ -367,10 +367,6 @@ Public Class Translator
     Return String.Join(".", parts.Select(Function(p) QuoteId(p)))
   End Function
 
-  Private Function Arg(toks As List(Of Tok), part As List(Of Tok)) As String
-    Return Translate(part, 0, part.Count - 1)
-  End Function
-
   ''' <summary>T-SQL functions that SQLite names or writes another way; Nothing for the others.</summary>
   Private Function FunctionCall(name As String, toks As List(Of Tok), from As Integer, [to] As Integer) As String
     Dim args = If([to] >= from, SqlText.SplitCommas(toks, from, [to]), New List(Of List(Of Tok)))
