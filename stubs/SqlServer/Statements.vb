@@ -476,7 +476,7 @@ Partial Public Class Session
             If kc.Kind = "F" OrElse kc.Kind = "C" Then SetTableSql(d) Else Rebuild(d)
           End If
         Else
-          Dim c = TableDef.Parse(New List(Of Tok) From {New Tok(TokKind.Word, "CREATE"), New Tok(TokKind.Word, "TABLE"), New Tok(TokKind.Quoted, table), New Tok(TokKind.LParen, "(")}.Concat(item).Concat({New Tok(TokKind.RParen, ")")}).ToList, tr).Columns(0)
+          Dim c = TableDef.ParseColumn(item, table, tr)
           If d.Column(c.Name) IsNot Nothing Then Throw New TdsException(2705, "Column names in each table must be unique. Column name '" & c.Name & "' in table '" & table & "' is specified more than once.")
           d.Columns.Add(c)
           Try
@@ -521,7 +521,7 @@ Partial Public Class Session
         End If
       Next
     ElseIf action = "ALTER" Then
-      Dim c = TableDef.Parse(New List(Of Tok) From {New Tok(TokKind.Word, "CREATE"), New Tok(TokKind.Word, "TABLE"), New Tok(TokKind.Quoted, table), New Tok(TokKind.LParen, "(")}.Concat(st.Skip(k + 2)).Concat({New Tok(TokKind.RParen, ")")}).ToList, tr).Columns(0)
+      Dim c = TableDef.ParseColumn(st.Skip(k + 2).ToList, table, tr)
       Dim old = d.Column(c.Name)
       If old Is Nothing Then Throw New TdsException(4924, "ALTER TABLE ALTER COLUMN failed because column '" & c.Name & "' does not exist in table '" & table & "'.")
       old.TypeName = c.TypeName : old.NotNull = c.NotNull

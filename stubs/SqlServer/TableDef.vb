@@ -137,7 +137,7 @@ Public Class TableDef
     Return d
   End Function
 
-  Private Shared Function ParseColumn(item As List(Of Tok), table As String, tr As Translator) As ColumnDef
+  Public Shared Function ParseColumn(item As List(Of Tok), table As String, tr As Translator) As ColumnDef
     Dim c As New ColumnDef
     c.Name = item(0).Text
     Dim i = 1
