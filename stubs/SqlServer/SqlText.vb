@@ -137,11 +137,7 @@ Public Module SqlText
       If t.Kind = TokKind.RParen Then depth -= 1
       Dim inBlock = block > 0
       If cur.Count > 0 AndAlso cur(0).Is_("IF") Then
-        If t.Is_("BEGIN") AndAlso Not (i + 1 < toks.Count AndAlso (toks(i + 1).Is_("TRAN") OrElse toks(i + 1).Is_("TRANSACTION"))) Then block += 1
-        If t.Is_("CASE") Then cases += 1
-        If t.Is_("END") Then
-          If cases > 0 Then cases -= 1 Else block -= 1
-        End If
+        CountBlocks(toks, i, block, cases)
         If t.Is_("ELSE") AndAlso block = 0 AndAlso cases = 0 Then ifBody = False
       End If
       If inBlock Then cur.Add(t) : Continue For
@@ -173,6 +169,17 @@ Public Module SqlText
     If cur.Count > 0 Then result.Add(cur)
     Return result.Where(Function(s) Not (s.Count = 1 AndAlso s(0).Is_("GO"))).ToList
   End Function
+
+  ''' <summary>Counts the BEGIN ... END blocks (BEGIN TRAN aside) and CASE ... END expressions
+  ''' that toks(i) opens or closes.</summary>
+  Public Sub CountBlocks(toks As List(Of Tok), i As Integer, ByRef block As Integer, ByRef cases As Integer)
+    Dim t = toks(i)
+    If t.Is_("BEGIN") AndAlso Not (i + 1 < toks.Count AndAlso (toks(i + 1).Is_("TRAN") OrElse toks(i + 1).Is_("TRANSACTION"))) Then block += 1
+    If t.Is_("CASE") Then cases += 1
+    If t.Is_("END") Then
+      If cases > 0 Then cases -= 1 Else block -= 1
+    End If
+  End Sub
 
   Public Function QuoteId(name As String) As String
     Return """" & name.Replace("""", """""") & """"

@@ -332,11 +332,7 @@ Partial Public Class Session
     For k = bodyAt To st.Count - 1
       If st(k).Kind = TokKind.LParen Then depth += 1
       If st(k).Kind = TokKind.RParen Then depth -= 1
-      If st(k).Is_("BEGIN") AndAlso Not (k + 1 < st.Count AndAlso (st(k + 1).Is_("TRAN") OrElse st(k + 1).Is_("TRANSACTION"))) Then block += 1
-      If st(k).Is_("CASE") Then cases += 1
-      If st(k).Is_("END") Then
-        If cases > 0 Then cases -= 1 Else block -= 1
-      End If
+      SqlText.CountBlocks(st, k, block, cases)
       If st(k).Is_("ELSE") AndAlso depth = 0 AndAlso block = 0 AndAlso cases = 0 Then elseAt = k : Exit For
     Next
     Dim cond = Lowered(NewTranslator(), st, 1, bodyAt - 1)
