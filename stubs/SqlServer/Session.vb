@@ -154,24 +154,35 @@ Partial Public Class Session
     NonQuery("PRAGMA foreign_keys=ON")
   End Sub
 
+  ''' <summary>A command of this server's own, its values given in turn as @p0, @p1 ...</summary>
+  Private Function NewCommand(sql As String, p As Object()) As SqliteCommand
+    Dim cmd = Conn.CreateCommand
+    cmd.CommandText = sql
+    For k = 0 To p.Length - 1
+      cmd.Parameters.Add(New SqliteParameter("@p" & k, p(k)))
+    Next
+    Return cmd
+  End Function
+
   Public Function NonQuery(sql As String, ParamArray p As Object()) As Integer
-    Using cmd = Conn.CreateCommand
-      cmd.CommandText = sql
-      For k = 0 To p.Length - 1
-        cmd.Parameters.Add(New SqliteParameter("@p" & k, p(k)))
-      Next
+    Using cmd = NewCommand(sql, p)
       Return cmd.ExecuteNonQuery
     End Using
   End Function
 
   Public Function Scalar(sql As String, ParamArray p As Object()) As Object
-    Using cmd = Conn.CreateCommand
-      cmd.CommandText = sql
-      For k = 0 To p.Length - 1
-        cmd.Parameters.Add(New SqliteParameter("@p" & k, p(k)))
-      Next
+    Using cmd = NewCommand(sql, p)
       Return cmd.ExecuteScalar
     End Using
+  End Function
+
+  ''' <summary>One column of a query's rows, as text.</summary>
+  Public Function Strings(sql As String, col As Integer, ParamArray p As Object()) As List(Of String)
+    Dim l As New List(Of String)
+    Using cmd = NewCommand(sql, p), rd = cmd.ExecuteReader
+      While rd.Read : l.Add(rd.GetString(col)) : End While
+    End Using
+    Return l
   End Function
 
   ' ------------------------------------------------------------------ requests
@@ -334,24 +345,10 @@ Partial Public Class Session
   ''' <summary>The name and kind (PK, UQ or index) of the unique key over these columns.</summary>
   Private Function UniqueKeyName(table As String, cols As List(Of String)) As String()
     Try
-      Using cmd = Conn.CreateCommand
-        cmd.CommandText = "SELECT name FROM sqlite_master WHERE type = 'index' AND sql LIKE 'CREATE UNIQUE%' AND tbl_name = @p0"
-        cmd.Parameters.Add(New SqliteParameter("@p0", table))
-        Dim names As New List(Of String)
-        Using rd = cmd.ExecuteReader
-          While rd.Read : names.Add(rd.GetString(0)) : End While
-        End Using
-        For Each n In names
-          Dim ic As New List(Of String)
-          Using c2 = Conn.CreateCommand
-            c2.CommandText = "PRAGMA index_info(" & QuoteId(n) & ")"
-            Using rd = c2.ExecuteReader
-              While rd.Read : ic.Add(rd.GetString(2)) : End While
-            End Using
-          End Using
-          If ic.Count = cols.Count AndAlso ic.All(Function(x) cols.Contains(x, StringComparer.OrdinalIgnoreCase)) Then Return {n, "index"}
-        Next
-      End Using
+      For Each n In Strings("SELECT name FROM sqlite_master WHERE type = 'index' AND sql LIKE 'CREATE UNIQUE%' AND tbl_name = @p0", 0, table)
+        Dim ic = Strings("PRAGMA index_info(" & QuoteId(n) & ")", 2)
+        If ic.Count = cols.Count AndAlso ic.All(Function(x) cols.Contains(x, StringComparer.OrdinalIgnoreCase)) Then Return {n, "index"}
+      Next
       Dim d = LoadTable(table)
       For Each c In d.Columns
         If cols.Count = 1 AndAlso String.Equals(c.Name, cols(0), StringComparison.OrdinalIgnoreCase) Then

@@ -376,14 +376,7 @@ Partial Public Class Session
   End Function
 
   Private Function TableNames(Optional type As String = "table") As List(Of String)
-    Dim l As New List(Of String)
-    Using cmd = Conn.CreateCommand
-      cmd.CommandText = "SELECT name FROM main.sqlite_master WHERE type = '" & type & "' AND name NOT LIKE 'sqlite\_%' ESCAPE '\' ORDER BY name"
-      Using rd = cmd.ExecuteReader
-        While rd.Read : l.Add(rd.GetString(0)) : End While
-      End Using
-    End Using
-    Return l
+    Return Strings("SELECT name FROM main.sqlite_master WHERE type = @p0 AND name NOT LIKE 'sqlite\_%' ESCAPE '\' ORDER BY name", 0, type)
   End Function
 
   Private Sub CreateTable(st As List(Of Tok))
@@ -544,22 +537,9 @@ Partial Public Class Session
 
   ''' <summary>Makes the table again under its new definition and copies its rows over.</summary>
   Private Sub Rebuild(d As TableDef)
-    Dim oldCols As New List(Of String)
-    Using cmd = Conn.CreateCommand
-      cmd.CommandText = "PRAGMA table_info(" & QuoteId(d.Name) & ")"
-      Using rd = cmd.ExecuteReader
-        While rd.Read : oldCols.Add(rd.GetString(1)) : End While
-      End Using
-    End Using
+    Dim oldCols = Strings("PRAGMA table_info(" & QuoteId(d.Name) & ")", 1)
     Dim common = d.Columns.Where(Function(c) oldCols.Contains(c.Name, StringComparer.OrdinalIgnoreCase)).Select(Function(c) QuoteId(c.Name)).ToList
-    Dim indexes As New List(Of String)
-    Using cmd = Conn.CreateCommand
-      cmd.CommandText = "SELECT sql FROM sqlite_master WHERE type = 'index' AND sql IS NOT NULL AND tbl_name = @p0 COLLATE NOCASE"
-      cmd.Parameters.Add(New SqliteParameter("@p0", d.Name))
-      Using rd = cmd.ExecuteReader
-        While rd.Read : indexes.Add(rd.GetString(0)) : End While
-      End Using
-    End Using
+    Dim indexes = Strings("SELECT sql FROM sqlite_master WHERE type = 'index' AND sql IS NOT NULL AND tbl_name = @p0 COLLATE NOCASE", 0, d.Name)
     Dim outside = TranDescriptor = 0
     If outside Then NonQuery("PRAGMA foreign_keys=OFF")
     NonQuery("PRAGMA legacy_alter_table=ON")
