@@ -96,28 +96,25 @@ Partial Public Class Session
     Dim db = str(68)
     If db = "" Then db = "master"
     Dim w As New TdsWriter
-    If Not Srv.CheckLogin(user, password) Then
-      w.Message(True, 18456, 14, "Login failed for user '" & user & "'.", Environment.MachineName)
-      w.Done(&HFD, 2, 0, 0)
-      Tds.SendMessage(Stream, Tds.TypeReply, w.Buf.ToArray, 4096)
-      Return False
-    End If
-    If Srv.DatabaseFile(db) Is Nothing Then
+    Dim ok = Srv.CheckLogin(user, password)
+    If ok AndAlso Srv.DatabaseFile(db) Is Nothing Then
       w.Message(True, 4060, 11, "Cannot open database """ & db & """ requested by the login. The login failed.", Environment.MachineName)
+      ok = False
+    End If
+    If Not ok Then
       w.Message(True, 18456, 14, "Login failed for user '" & user & "'.", Environment.MachineName)
       w.Done(&HFD, 2, 0, 0)
       Tds.SendMessage(Stream, Tds.TypeReply, w.Buf.ToArray, 4096)
       Return False
     End If
     Login = user
-    db = Srv.CanonicalName(db)
     OpenDatabase(db)
-    InitialDatabase = db
+    InitialDatabase = Database
     SyncLock Srv.Lock
       Srv.Sessions.Add(Me)
     End SyncLock
-    w.EnvChange(1, db, "master")
-    w.Message(False, 5701, 0, "Changed database context to '" & db & "'.", Environment.MachineName)
+    w.EnvChange(1, Database, "master")
+    w.Message(False, 5701, 0, "Changed database context to '" & Database & "'.", Environment.MachineName)
     w.EnvChangeBytes(7, Tds.Collation, New Byte() {})
     w.EnvChange(2, "us_english", "")
     w.LoginAck()
