@@ -5,418 +5,418 @@ Imports System.Net.Sockets
 
 ''' <summary>One TDS message: the packets of one request joined together.</summary>
 Public Class TdsMessage
-  Public PacketType As Byte
-  Public Status As Byte
-  Public Data As Byte()
+    Public PacketType As Byte
+    Public Status As Byte
+    Public Data As Byte()
 End Class
 
 ''' <summary>A result column: its name and the SQL Server type it is sent as.</summary>
 Public Class TdsColumn
-  Public Name As String
-  ''' <summary>int, bigint, smallint, tinyint, bit, float, decimal, datetime, uniqueidentifier, nvarchar, varbinary</summary>
-  Public SqlType As String
-  Public Scale As Integer
-  Public [Long] As Boolean
+    Public Name As String
+    ''' <summary>int, bigint, smallint, tinyint, bit, float, decimal, datetime, uniqueidentifier, nvarchar, varbinary</summary>
+    Public SqlType As String
+    Public Scale As Integer
+    Public [Long] As Boolean
 End Class
 
 Public Module Tds
-  Public Const TypeBatch As Byte = 1
-  Public Const TypeRpc As Byte = 3
-  Public Const TypeReply As Byte = 4
-  Public Const TypeAttention As Byte = 6
-  Public Const TypeTransaction As Byte = 14
-  Public Const TypeLogin7 As Byte = 16
-  Public Const TypePrelogin As Byte = 18
-  Public ReadOnly Collation As Byte() = {&H9, &H4, &HD0, &H0, &H34}
+    Public Const TypeBatch As Byte = 1
+    Public Const TypeRpc As Byte = 3
+    Public Const TypeReply As Byte = 4
+    Public Const TypeAttention As Byte = 6
+    Public Const TypeTransaction As Byte = 14
+    Public Const TypeLogin7 As Byte = 16
+    Public Const TypePrelogin As Byte = 18
+    Public ReadOnly Collation As Byte() = {&H9, &H4, &HD0, &H0, &H34}
 
-  Public Function ReadMessage(s As NetworkStream) As TdsMessage
-    Dim ms As New MemoryStream
-    Dim msg As New TdsMessage
-    Dim first As Boolean = True
-    Do
-      Dim h = ReadExact(s, 8)
-      If h Is Nothing Then Return Nothing
-      Dim len As Integer = (CInt(h(2)) << 8) Or h(3)
-      Dim body = ReadExact(s, len - 8)
-      If body Is Nothing Then Return Nothing
-      If first Then msg.PacketType = h(0) : msg.Status = h(1) : first = False
-      ms.Write(body, 0, body.Length)
-      If (h(1) And 1) <> 0 Then Exit Do
-    Loop
-    msg.Data = ms.ToArray
-    Return msg
-  End Function
+    Public Function ReadMessage(s As NetworkStream) As TdsMessage
+        Dim ms As New MemoryStream
+        Dim msg As New TdsMessage
+        Dim first As Boolean = True
+        Do
+            Dim h = ReadExact(s, 8)
+            If h Is Nothing Then Return Nothing
+            Dim len As Integer = (CInt(h(2)) << 8) Or h(3)
+            Dim body = ReadExact(s, len - 8)
+            If body Is Nothing Then Return Nothing
+            If first Then msg.PacketType = h(0) : msg.Status = h(1) : first = False
+            ms.Write(body, 0, body.Length)
+            If (h(1) And 1) <> 0 Then Exit Do
+        Loop
+        msg.Data = ms.ToArray
+        Return msg
+    End Function
 
-  Private Function ReadExact(s As NetworkStream, n As Integer) As Byte()
-    Dim b(n - 1) As Byte
-    Dim got As Integer = 0
-    While got < n
-      Dim r = s.Read(b, got, n - got)
-      If r <= 0 Then Return Nothing
-      got += r
-    End While
-    Return b
-  End Function
+    Private Function ReadExact(s As NetworkStream, n As Integer) As Byte()
+        Dim b(n - 1) As Byte
+        Dim got As Integer = 0
+        While got < n
+            Dim r = s.Read(b, got, n - got)
+            If r <= 0 Then Return Nothing
+            got += r
+        End While
+        Return b
+    End Function
 
-  ''' <summary>Sends a whole reply, cut into packets no longer than the agreed packet size.</summary>
-  Public Sub SendMessage(s As NetworkStream, type As Byte, data As Byte(), packetSize As Integer)
-    Dim room = packetSize - 8
-    Dim pos = 0
-    Dim id As Byte = 1
-    Do
-      Dim n = Math.Min(room, data.Length - pos)
-      Dim last = (pos + n >= data.Length)
-      Dim p(n + 7) As Byte
-      p(0) = type : p(1) = If(last, CByte(1), CByte(0))
-      p(2) = CByte((n + 8) >> 8) : p(3) = CByte((n + 8) And 255)
-      p(4) = 0 : p(5) = 51 : p(6) = id : p(7) = 0
-      Array.Copy(data, pos, p, 8, n)
-      s.Write(p, 0, p.Length)
-      pos += n : id = CByte((id + 1) Mod 256)
-      If last Then Exit Do
-    Loop
-    s.Flush()
-  End Sub
+    ''' <summary>Sends a whole reply, cut into packets no longer than the agreed packet size.</summary>
+    Public Sub SendMessage(s As NetworkStream, type As Byte, data As Byte(), packetSize As Integer)
+        Dim room = packetSize - 8
+        Dim pos = 0
+        Dim id As Byte = 1
+        Do
+            Dim n = Math.Min(room, data.Length - pos)
+            Dim last = (pos + n >= data.Length)
+            Dim p(n + 7) As Byte
+            p(0) = type : p(1) = If(last, CByte(1), CByte(0))
+            p(2) = CByte((n + 8) >> 8) : p(3) = CByte((n + 8) And 255)
+            p(4) = 0 : p(5) = 51 : p(6) = id : p(7) = 0
+            Array.Copy(data, pos, p, 8, n)
+            s.Write(p, 0, p.Length)
+            pos += n : id = CByte((id + 1) Mod 256)
+            If last Then Exit Do
+        Loop
+        s.Flush()
+    End Sub
 End Module
 
 ''' <summary>Reads the little-endian values of a request.</summary>
 Public Class TdsReader
-  Public Data As Byte()
-  Public Pos As Integer
+    Public Data As Byte()
+    Public Pos As Integer
 
-  Sub New(d As Byte(), Optional start As Integer = 0)
-    Data = d : Pos = start
-  End Sub
+    Sub New(d As Byte(), Optional start As Integer = 0)
+        Data = d : Pos = start
+    End Sub
 
-  Public ReadOnly Property AtEnd As Boolean
-    Get
-      Return Pos >= Data.Length
-    End Get
-  End Property
-  Public Function U8() As Byte
-    Pos += 1 : Return Data(Pos - 1)
-  End Function
-  Public Function U16() As Integer
-    Pos += 2 : Return BitConverter.ToUInt16(Data, Pos - 2)
-  End Function
-  Public Function I32() As Integer
-    Pos += 4 : Return BitConverter.ToInt32(Data, Pos - 4)
-  End Function
-  Public Function U32() As Long
-    Pos += 4 : Return BitConverter.ToUInt32(Data, Pos - 4)
-  End Function
-  Public Function I64() As Long
-    Pos += 8 : Return BitConverter.ToInt64(Data, Pos - 8)
-  End Function
-  Public Function Bytes(n As Integer) As Byte()
-    Dim b(n - 1) As Byte
-    Array.Copy(Data, Pos, b, 0, n) : Pos += n
-    Return b
-  End Function
-  Public Function UniChars(n As Integer) As String
-    Dim s = Encoding.Unicode.GetString(Data, Pos, n * 2)
-    Pos += n * 2 : Return s
-  End Function
-  Public Function BVarChar() As String
-    Return UniChars(U8())
-  End Function
+    Public ReadOnly Property AtEnd As Boolean
+        Get
+            Return Pos >= Data.Length
+        End Get
+    End Property
+    Public Function U8() As Byte
+        Pos += 1 : Return Data(Pos - 1)
+    End Function
+    Public Function U16() As Integer
+        Pos += 2 : Return BitConverter.ToUInt16(Data, Pos - 2)
+    End Function
+    Public Function I32() As Integer
+        Pos += 4 : Return BitConverter.ToInt32(Data, Pos - 4)
+    End Function
+    Public Function U32() As Long
+        Pos += 4 : Return BitConverter.ToUInt32(Data, Pos - 4)
+    End Function
+    Public Function I64() As Long
+        Pos += 8 : Return BitConverter.ToInt64(Data, Pos - 8)
+    End Function
+    Public Function Bytes(n As Integer) As Byte()
+        Dim b(n - 1) As Byte
+        Array.Copy(Data, Pos, b, 0, n) : Pos += n
+        Return b
+    End Function
+    Public Function UniChars(n As Integer) As String
+        Dim s = Encoding.Unicode.GetString(Data, Pos, n * 2)
+        Pos += n * 2 : Return s
+    End Function
+    Public Function BVarChar() As String
+        Return UniChars(U8())
+    End Function
 
-  ''' <summary>Skips ALL_HEADERS and returns the transaction descriptor found there (0 for none).</summary>
-  Public Function AllHeaders() As Long
-    Dim start = Pos
-    Dim total = I32()
-    Dim descriptor As Long = 0
-    While Pos < start + total
-      Dim hStart = Pos
-      Dim hLen = I32()
-      Dim hType = U16()
-      If hType = 2 Then descriptor = I64()
-      Pos = hStart + hLen
-    End While
-    Pos = start + total
-    Return descriptor
-  End Function
+    ''' <summary>Skips ALL_HEADERS and returns the transaction descriptor found there (0 for none).</summary>
+    Public Function AllHeaders() As Long
+        Dim start = Pos
+        Dim total = I32()
+        Dim descriptor As Long = 0
+        While Pos < start + total
+            Dim hStart = Pos
+            Dim hLen = I32()
+            Dim hType = U16()
+            If hType = 2 Then descriptor = I64()
+            Pos = hStart + hLen
+        End While
+        Pos = start + total
+        Return descriptor
+    End Function
 
-  ''' <summary>Reads a TYPE_INFO and the value after it, as a .NET value (DBNull for NULL).</summary>
-  Public Function TypedValue() As Object
-    Dim t = U8()
-    Select Case t
-      Case &H30 : Return CLng(U8())
-      Case &H34 : Return CLng(BitConverter.ToInt16(Bytes(2), 0))
-      Case &H38 : Return CLng(I32())
-      Case &H7F : Return I64()
-      Case &H32 : Return CLng(U8())
-      Case &H3B : Return CDbl(BitConverter.ToSingle(Bytes(4), 0))
-      Case &H3E : Return BitConverter.ToDouble(Bytes(8), 0)
-      Case &H3D : Return DateTimeFromTds(I32(), U32())
-      Case &H3A : Return New DateTime(1900, 1, 1).AddDays(U16()).AddMinutes(U16())
-      Case &H3C : Return MoneyFromTds(8)
-      Case &H7A : Return MoneyFromTds(4)
-      Case &H26, &H68, &H6D, &H6F, &H6E, &H24
-        U8()
-        Dim n = U8()
-        If n = 0 Then Return DBNull.Value
+    ''' <summary>Reads a TYPE_INFO and the value after it, as a .NET value (DBNull for NULL).</summary>
+    Public Function TypedValue() As Object
+        Dim t = U8()
         Select Case t
-          Case &H26, &H68
-            Select Case n
-              Case 1 : Return CLng(U8())
-              Case 2 : Return CLng(BitConverter.ToInt16(Bytes(2), 0))
-              Case 4 : Return CLng(I32())
-              Case Else : Return I64()
-            End Select
-          Case &H6D
-            If n = 4 Then Return CDbl(BitConverter.ToSingle(Bytes(4), 0))
-            Return BitConverter.ToDouble(Bytes(8), 0)
-          Case &H6F
-            If n = 4 Then Return New DateTime(1900, 1, 1).AddDays(U16()).AddMinutes(U16())
-            Return DateTimeFromTds(I32(), U32())
-          Case &H6E
-            Return MoneyFromTds(n)
-          Case Else
-            Return New Guid(Bytes(16))
+            Case &H30 : Return CLng(U8())
+            Case &H34 : Return CLng(BitConverter.ToInt16(Bytes(2), 0))
+            Case &H38 : Return CLng(I32())
+            Case &H7F : Return I64()
+            Case &H32 : Return CLng(U8())
+            Case &H3B : Return CDbl(BitConverter.ToSingle(Bytes(4), 0))
+            Case &H3E : Return BitConverter.ToDouble(Bytes(8), 0)
+            Case &H3D : Return DateTimeFromTds(I32(), U32())
+            Case &H3A : Return New DateTime(1900, 1, 1).AddDays(U16()).AddMinutes(U16())
+            Case &H3C : Return MoneyFromTds(8)
+            Case &H7A : Return MoneyFromTds(4)
+            Case &H26, &H68, &H6D, &H6F, &H6E, &H24
+                U8()
+                Dim n = U8()
+                If n = 0 Then Return DBNull.Value
+                Select Case t
+                    Case &H26, &H68
+                        Select Case n
+                            Case 1 : Return CLng(U8())
+                            Case 2 : Return CLng(BitConverter.ToInt16(Bytes(2), 0))
+                            Case 4 : Return CLng(I32())
+                            Case Else : Return I64()
+                        End Select
+                    Case &H6D
+                        If n = 4 Then Return CDbl(BitConverter.ToSingle(Bytes(4), 0))
+                        Return BitConverter.ToDouble(Bytes(8), 0)
+                    Case &H6F
+                        If n = 4 Then Return New DateTime(1900, 1, 1).AddDays(U16()).AddMinutes(U16())
+                        Return DateTimeFromTds(I32(), U32())
+                    Case &H6E
+                        Return MoneyFromTds(n)
+                    Case Else
+                        Return New Guid(Bytes(16))
+                End Select
+            Case &H6A, &H6C
+                U8() : U8()
+                Dim scale = U8()
+                Dim n = U8()
+                If n = 0 Then Return DBNull.Value
+                Dim sign = U8()
+                Dim mag = Bytes(n - 1)
+                Dim v As Decimal = 0
+                For i = mag.Length - 1 To 0 Step -1
+                    v = v * 256D + mag(i)
+                Next
+                v = v / CDec(Math.Pow(10, scale))
+                Return If(sign = 0, -v, v)
+            Case &H28
+                Dim n = U8()
+                If n = 0 Then Return DBNull.Value
+                Dim b = Bytes(3)
+                Return New DateTime(1, 1, 1).AddDays(b(0) Or (CInt(b(1)) << 8) Or (CInt(b(2)) << 16))
+            Case &H29, &H2A, &H2B
+                Dim scale = U8()
+                Dim n = U8()
+                If n = 0 Then Return DBNull.Value
+                Dim b = Bytes(n)
+                Dim tlen = If(scale <= 2, 3, If(scale <= 4, 4, 5))
+                Dim ticks As Long = 0
+                For i = tlen - 1 To 0 Step -1
+                    ticks = ticks * 256 + b(i)
+                Next
+                ticks = CLng(ticks * Math.Pow(10, 7 - scale))
+                If t = &H29 Then Return New DateTime(ticks)
+                Dim days = b(tlen) Or (CInt(b(tlen + 1)) << 8) Or (CInt(b(tlen + 2)) << 16)
+                Return New DateTime(1, 1, 1).AddDays(days).AddTicks(ticks)
+            Case &HE7, &HA7, &HEF, &HAF, &HA5, &HAD
+                Dim maxLen = U16()
+                If t <> &HA5 AndAlso t <> &HAD Then Bytes(5)
+                Dim raw As Byte()
+                If maxLen = &HFFFF Then
+                    raw = Plp()
+                Else
+                    Dim n = U16()
+                    If n = &HFFFF Then Return DBNull.Value
+                    raw = Bytes(n)
+                End If
+                If raw Is Nothing Then Return DBNull.Value
+                Return TextOf(t, raw)
+            Case &H63, &H23, &H22
+                I32()
+                If t <> &H22 Then Bytes(5)
+                Dim n = I32()
+                If n = -1 Then Return DBNull.Value
+                Return TextOf(t, Bytes(n))
+            Case Else
+                Throw New TdsException(8016, "The incoming RPC request has a parameter of a type that this server does not support (0x" & Hex(t) & ").")
         End Select
-      Case &H6A, &H6C
-        U8() : U8()
-        Dim scale = U8()
-        Dim n = U8()
-        If n = 0 Then Return DBNull.Value
-        Dim sign = U8()
-        Dim mag = Bytes(n - 1)
-        Dim v As Decimal = 0
-        For i = mag.Length - 1 To 0 Step -1
-          v = v * 256D + mag(i)
-        Next
-        v = v / CDec(Math.Pow(10, scale))
-        Return If(sign = 0, -v, v)
-      Case &H28
-        Dim n = U8()
-        If n = 0 Then Return DBNull.Value
-        Dim b = Bytes(3)
-        Return New DateTime(1, 1, 1).AddDays(b(0) Or (CInt(b(1)) << 8) Or (CInt(b(2)) << 16))
-      Case &H29, &H2A, &H2B
-        Dim scale = U8()
-        Dim n = U8()
-        If n = 0 Then Return DBNull.Value
-        Dim b = Bytes(n)
-        Dim tlen = If(scale <= 2, 3, If(scale <= 4, 4, 5))
-        Dim ticks As Long = 0
-        For i = tlen - 1 To 0 Step -1
-          ticks = ticks * 256 + b(i)
-        Next
-        ticks = CLng(ticks * Math.Pow(10, 7 - scale))
-        If t = &H29 Then Return New DateTime(ticks)
-        Dim days = b(tlen) Or (CInt(b(tlen + 1)) << 8) Or (CInt(b(tlen + 2)) << 16)
-        Return New DateTime(1, 1, 1).AddDays(days).AddTicks(ticks)
-      Case &HE7, &HA7, &HEF, &HAF, &HA5, &HAD
-        Dim maxLen = U16()
-        If t <> &HA5 AndAlso t <> &HAD Then Bytes(5)
-        Dim raw As Byte()
-        If maxLen = &HFFFF Then
-          raw = Plp()
+    End Function
+
+    Private Function TextOf(t As Byte, raw As Byte()) As Object
+        Select Case t
+            Case &HE7, &HEF, &H63 : Return Encoding.Unicode.GetString(raw)
+            Case &HA7, &HAF, &H23 : Return Encoding.GetEncoding(1252).GetString(raw)
+            Case Else : Return raw
+        End Select
+    End Function
+
+    Private Function Plp() As Byte()
+        Dim total = I64()
+        If total = -1 Then Return Nothing
+        Dim ms As New MemoryStream
+        Do
+            Dim n = I32()
+            If n = 0 Then Exit Do
+            ms.Write(Data, Pos, n) : Pos += n
+        Loop
+        Return ms.ToArray
+    End Function
+
+    Private Function MoneyFromTds(n As Integer) As Decimal
+        Dim v As Long
+        If n = 4 Then
+            v = I32()
         Else
-          Dim n = U16()
-          If n = &HFFFF Then Return DBNull.Value
-          raw = Bytes(n)
+            Dim hi As Long = I32()
+            v = (hi << 32) Or U32()
         End If
-        If raw Is Nothing Then Return DBNull.Value
-        Return TextOf(t, raw)
-      Case &H63, &H23, &H22
-        I32()
-        If t <> &H22 Then Bytes(5)
-        Dim n = I32()
-        If n = -1 Then Return DBNull.Value
-        Return TextOf(t, Bytes(n))
-      Case Else
-        Throw New TdsException(8016, "The incoming RPC request has a parameter of a type that this server does not support (0x" & Hex(t) & ").")
-    End Select
-  End Function
+        Return CDec(v) / 10000D
+    End Function
 
-  Private Function TextOf(t As Byte, raw As Byte()) As Object
-    Select Case t
-      Case &HE7, &HEF, &H63 : Return Encoding.Unicode.GetString(raw)
-      Case &HA7, &HAF, &H23 : Return Encoding.GetEncoding(1252).GetString(raw)
-      Case Else : Return raw
-    End Select
-  End Function
-
-  Private Function Plp() As Byte()
-    Dim total = I64()
-    If total = -1 Then Return Nothing
-    Dim ms As New MemoryStream
-    Do
-      Dim n = I32()
-      If n = 0 Then Exit Do
-      ms.Write(Data, Pos, n) : Pos += n
-    Loop
-    Return ms.ToArray
-  End Function
-
-  Private Function MoneyFromTds(n As Integer) As Decimal
-    Dim v As Long
-    If n = 4 Then
-      v = I32()
-    Else
-      Dim hi As Long = I32()
-      v = (hi << 32) Or U32()
-    End If
-    Return CDec(v) / 10000D
-  End Function
-
-  Public Shared Function DateTimeFromTds(days As Integer, ticks As Long) As DateTime
-    Return New DateTime(1900, 1, 1).AddDays(days).AddMilliseconds(Math.Round(ticks * 10 / 3.0))
-  End Function
+    Public Shared Function DateTimeFromTds(days As Integer, ticks As Long) As DateTime
+        Return New DateTime(1900, 1, 1).AddDays(days).AddMilliseconds(Math.Round(ticks * 10 / 3.0))
+    End Function
 End Class
 
 ''' <summary>Builds the token stream of one reply.</summary>
 Public Class TdsWriter
-  Public Buf As New MemoryStream
+    Public Buf As New MemoryStream
 
-  Public Sub U8(b As Integer)
-    Buf.WriteByte(CByte(b And 255))
-  End Sub
-  Public Sub U16(v As Integer)
-    U8(v) : U8(v >> 8)
-  End Sub
-  Public Sub I32(v As Integer)
-    Raw(BitConverter.GetBytes(v))
-  End Sub
-  Public Sub I64(v As Long)
-    Raw(BitConverter.GetBytes(v))
-  End Sub
-  Public Sub Raw(b As Byte())
-    Buf.Write(b, 0, b.Length)
-  End Sub
-  Public Sub BVarChar(s As String)
-    If s Is Nothing Then s = ""
-    U8(s.Length) : Raw(Encoding.Unicode.GetBytes(s))
-  End Sub
-  Public Sub USVarChar(s As String)
-    U16(s.Length) : Raw(Encoding.Unicode.GetBytes(s))
-  End Sub
+    Public Sub U8(b As Integer)
+        Buf.WriteByte(CByte(b And 255))
+    End Sub
+    Public Sub U16(v As Integer)
+        U8(v) : U8(v >> 8)
+    End Sub
+    Public Sub I32(v As Integer)
+        Raw(BitConverter.GetBytes(v))
+    End Sub
+    Public Sub I64(v As Long)
+        Raw(BitConverter.GetBytes(v))
+    End Sub
+    Public Sub Raw(b As Byte())
+        Buf.Write(b, 0, b.Length)
+    End Sub
+    Public Sub BVarChar(s As String)
+        If s Is Nothing Then s = ""
+        U8(s.Length) : Raw(Encoding.Unicode.GetBytes(s))
+    End Sub
+    Public Sub USVarChar(s As String)
+        U16(s.Length) : Raw(Encoding.Unicode.GetBytes(s))
+    End Sub
 
-  Public Sub EnvChange(type As Integer, newValue As String, oldValue As String)
-    Dim body As New TdsWriter
-    body.U8(type) : body.BVarChar(newValue) : body.BVarChar(oldValue)
-    Token(&HE3, body)
-  End Sub
-  Public Sub EnvChangeBytes(type As Integer, newValue As Byte(), oldValue As Byte())
-    Dim body As New TdsWriter
-    body.U8(type)
-    body.U8(newValue.Length) : body.Raw(newValue)
-    body.U8(oldValue.Length) : body.Raw(oldValue)
-    Token(&HE3, body)
-  End Sub
-  Private Sub Token(t As Integer, body As TdsWriter)
-    U8(t) : U16(CInt(body.Buf.Length)) : Raw(body.Buf.ToArray)
-  End Sub
+    Public Sub EnvChange(type As Integer, newValue As String, oldValue As String)
+        Dim body As New TdsWriter
+        body.U8(type) : body.BVarChar(newValue) : body.BVarChar(oldValue)
+        Token(&HE3, body)
+    End Sub
+    Public Sub EnvChangeBytes(type As Integer, newValue As Byte(), oldValue As Byte())
+        Dim body As New TdsWriter
+        body.U8(type)
+        body.U8(newValue.Length) : body.Raw(newValue)
+        body.U8(oldValue.Length) : body.Raw(oldValue)
+        Token(&HE3, body)
+    End Sub
+    Private Sub Token(t As Integer, body As TdsWriter)
+        U8(t) : U16(CInt(body.Buf.Length)) : Raw(body.Buf.ToArray)
+    End Sub
 
-  Public Sub LoginAck()
-    Dim body As New TdsWriter
-    body.U8(1)
-    body.Raw(New Byte() {&H74, 0, 0, 4})
-    body.BVarChar("Microsoft SQL Server")
-    body.Raw(New Byte() {11, 0, 7, &HD0})
-    Token(&HAD, body)
-  End Sub
+    Public Sub LoginAck()
+        Dim body As New TdsWriter
+        body.U8(1)
+        body.Raw(New Byte() {&H74, 0, 0, 4})
+        body.BVarChar("Microsoft SQL Server")
+        body.Raw(New Byte() {11, 0, 7, &HD0})
+        Token(&HAD, body)
+    End Sub
 
-  Public Sub Message(isError As Boolean, number As Integer, cls As Integer, text As String, server As String)
-    Dim body As New TdsWriter
-    body.I32(number) : body.U8(1) : body.U8(cls)
-    body.USVarChar(text) : body.BVarChar(server) : body.BVarChar("") : body.I32(1)
-    Token(If(isError, &HAA, &HAB), body)
-  End Sub
+    Public Sub Message(isError As Boolean, number As Integer, cls As Integer, text As String, server As String)
+        Dim body As New TdsWriter
+        body.I32(number) : body.U8(1) : body.U8(cls)
+        body.USVarChar(text) : body.BVarChar(server) : body.BVarChar("") : body.I32(1)
+        Token(If(isError, &HAA, &HAB), body)
+    End Sub
 
-  ''' <summary>DONE (0xFD), DONEPROC (0xFE) or DONEINPROC (0xFF).</summary>
-  Public Sub Done(token As Integer, status As Integer, curCmd As Integer, count As Long)
-    U8(token) : U16(status) : U16(curCmd) : I64(count)
-  End Sub
+    ''' <summary>DONE (0xFD), DONEPROC (0xFE) or DONEINPROC (0xFF).</summary>
+    Public Sub Done(token As Integer, status As Integer, curCmd As Integer, count As Long)
+        U8(token) : U16(status) : U16(curCmd) : I64(count)
+    End Sub
 
-  Public Sub ReturnStatus(v As Integer)
-    U8(&H79) : I32(v)
-  End Sub
+    Public Sub ReturnStatus(v As Integer)
+        U8(&H79) : I32(v)
+    End Sub
 
-  Public Sub ColMetadata(cols As IList(Of TdsColumn))
-    U8(&H81) : U16(cols.Count)
-    For Each c In cols
-      I32(0) : U16(&H9)
-      Select Case c.SqlType
-        Case "int" : U8(&H26) : U8(4)
-        Case "bigint" : U8(&H26) : U8(8)
-        Case "smallint" : U8(&H26) : U8(2)
-        Case "tinyint" : U8(&H26) : U8(1)
-        Case "bit" : U8(&H68) : U8(1)
-        Case "float" : U8(&H6D) : U8(8)
-        Case "datetime" : U8(&H6F) : U8(8)
-        Case "uniqueidentifier" : U8(&H24) : U8(16)
-        Case "decimal" : U8(&H6A) : U8(17) : U8(38) : U8(c.Scale)
-        Case "varbinary" : U8(&HA5) : U16(If(c.Long, &HFFFF, 8000))
-        Case Else : U8(&HE7) : U16(If(c.Long, &HFFFF, 8000)) : Raw(Collation)
-      End Select
-      BVarChar(c.Name)
-    Next
-  End Sub
+    Public Sub ColMetadata(cols As IList(Of TdsColumn))
+        U8(&H81) : U16(cols.Count)
+        For Each c In cols
+            I32(0) : U16(&H9)
+            Select Case c.SqlType
+                Case "int" : U8(&H26) : U8(4)
+                Case "bigint" : U8(&H26) : U8(8)
+                Case "smallint" : U8(&H26) : U8(2)
+                Case "tinyint" : U8(&H26) : U8(1)
+                Case "bit" : U8(&H68) : U8(1)
+                Case "float" : U8(&H6D) : U8(8)
+                Case "datetime" : U8(&H6F) : U8(8)
+                Case "uniqueidentifier" : U8(&H24) : U8(16)
+                Case "decimal" : U8(&H6A) : U8(17) : U8(38) : U8(c.Scale)
+                Case "varbinary" : U8(&HA5) : U16(If(c.Long, &HFFFF, 8000))
+                Case Else : U8(&HE7) : U16(If(c.Long, &HFFFF, 8000)) : Raw(Collation)
+            End Select
+            BVarChar(c.Name)
+        Next
+    End Sub
 
-  Public Sub Row(cols As IList(Of TdsColumn), values As Object())
-    U8(&HD1)
-    For i = 0 To cols.Count - 1
-      Value(cols(i), values(i))
-    Next
-  End Sub
+    Public Sub Row(cols As IList(Of TdsColumn), values As Object())
+        U8(&HD1)
+        For i = 0 To cols.Count - 1
+            Value(cols(i), values(i))
+        Next
+    End Sub
 
-  Private Sub Value(c As TdsColumn, v As Object)
-    Dim isNull = v Is Nothing OrElse TypeOf v Is DBNull
-    Select Case c.SqlType
-      Case "int", "bigint", "smallint", "tinyint", "bit", "float", "datetime", "uniqueidentifier", "decimal"
-        If isNull Then U8(0) : Return
-    End Select
-    Select Case c.SqlType
-      Case "int" : U8(4) : I32(CInt(v))
-      Case "bigint" : U8(8) : I64(CLng(v))
-      Case "smallint" : U8(2) : U16(CInt(v))
-      Case "tinyint" : U8(1) : U8(CInt(v))
-      Case "bit" : U8(1) : U8(If(CBool(v), 1, 0))
-      Case "float" : U8(8) : Raw(BitConverter.GetBytes(CDbl(v)))
-      Case "datetime"
-        Dim d = CDate(v)
-        Dim days = CInt((d.Date - New DateTime(1900, 1, 1)).TotalDays)
-        Dim ticks = CLng(Math.Round(d.TimeOfDay.TotalMilliseconds * 0.3))
-        U8(8) : I32(days) : Raw(BitConverter.GetBytes(CUInt(ticks)))
-      Case "uniqueidentifier" : U8(16) : Raw(CType(v, Guid).ToByteArray)
-      Case "decimal"
-        Dim d = CDec(v)
-        Dim scaled = Decimal.Round(d * CDec(Math.Pow(10, c.Scale)))
-        Dim bits = Decimal.GetBits(Math.Abs(scaled))
-        U8(17) : U8(If(scaled < 0, 0, 1))
-        I32(bits(0)) : I32(bits(1)) : I32(bits(2)) : I32(0)
-      Case Else
-        Dim b As Byte()
-        If isNull Then
-          b = Nothing
-        ElseIf c.SqlType = "varbinary" Then
-          b = CType(v, Byte())
-        Else
-          b = Encoding.Unicode.GetBytes(CStr(v))
-        End If
-        If c.Long Then
-          If b Is Nothing Then I64(-1) : Return
-          I64(b.Length)
-          If b.Length > 0 Then I32(b.Length) : Raw(b)
-          I32(0)
-        Else
-          If b Is Nothing Then U16(&HFFFF) : Return
-          U16(b.Length) : Raw(b)
-        End If
-    End Select
-  End Sub
+    Private Sub Value(c As TdsColumn, v As Object)
+        Dim isNull = v Is Nothing OrElse TypeOf v Is DBNull
+        Select Case c.SqlType
+            Case "int", "bigint", "smallint", "tinyint", "bit", "float", "datetime", "uniqueidentifier", "decimal"
+                If isNull Then U8(0) : Return
+        End Select
+        Select Case c.SqlType
+            Case "int" : U8(4) : I32(CInt(v))
+            Case "bigint" : U8(8) : I64(CLng(v))
+            Case "smallint" : U8(2) : U16(CInt(v))
+            Case "tinyint" : U8(1) : U8(CInt(v))
+            Case "bit" : U8(1) : U8(If(CBool(v), 1, 0))
+            Case "float" : U8(8) : Raw(BitConverter.GetBytes(CDbl(v)))
+            Case "datetime"
+                Dim d = CDate(v)
+                Dim days = CInt((d.Date - New DateTime(1900, 1, 1)).TotalDays)
+                Dim ticks = CLng(Math.Round(d.TimeOfDay.TotalMilliseconds * 0.3))
+                U8(8) : I32(days) : Raw(BitConverter.GetBytes(CUInt(ticks)))
+            Case "uniqueidentifier" : U8(16) : Raw(CType(v, Guid).ToByteArray)
+            Case "decimal"
+                Dim d = CDec(v)
+                Dim scaled = Decimal.Round(d * CDec(Math.Pow(10, c.Scale)))
+                Dim bits = Decimal.GetBits(Math.Abs(scaled))
+                U8(17) : U8(If(scaled < 0, 0, 1))
+                I32(bits(0)) : I32(bits(1)) : I32(bits(2)) : I32(0)
+            Case Else
+                Dim b As Byte()
+                If isNull Then
+                    b = Nothing
+                ElseIf c.SqlType = "varbinary" Then
+                    b = CType(v, Byte())
+                Else
+                    b = Encoding.Unicode.GetBytes(CStr(v))
+                End If
+                If c.Long Then
+                    If b Is Nothing Then I64(-1) : Return
+                    I64(b.Length)
+                    If b.Length > 0 Then I32(b.Length) : Raw(b)
+                    I32(0)
+                Else
+                    If b Is Nothing Then U16(&HFFFF) : Return
+                    U16(b.Length) : Raw(b)
+                End If
+        End Select
+    End Sub
 End Class
 
 ''' <summary>An error to report to the client with SQL Server's number and severity.</summary>
 Public Class TdsException
-  Inherits Exception
-  Public Number As Integer
-  Public Severity As Integer
-  Sub New(number As Integer, text As String, Optional severity As Integer = 16)
-    MyBase.New(text)
-    Me.Number = number : Me.Severity = severity
-  End Sub
+    Inherits Exception
+    Public Number As Integer
+    Public Severity As Integer
+    Sub New(number As Integer, text As String, Optional severity As Integer = 16)
+        MyBase.New(text)
+        Me.Number = number : Me.Severity = severity
+    End Sub
 End Class
