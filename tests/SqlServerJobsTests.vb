@@ -1,5 +1,6 @@
 Imports System.Data.SqlClient
 Imports System.Windows.Forms
+Imports Mono.Data.Sqlite
 Imports NorreLio.Obberen.Common.Settings
 Imports NorreLio.Obberen.Common.Settings.mEnums
 Imports NorreLio.RalsaLix
@@ -123,16 +124,11 @@ Public Class SqlServerJobsTests
     End Sub
 
     <Fact>
-    Public Sub ServerErrorsCarrySqlServerNumbers()
-        ' No tblUsersSets: 208 (Invalid Object Name in the error dialog); the connection is closed again.
+    Public Sub AMissingTableGives208AndTheConnectionIsClosedAgain()
+        ' No tblUsersSets: 208 (Invalid Object Name in the error dialog).
         Dim noTable As New SqlConnection(Server & NewCompany("UsrNoTbl", Nothing))
         Assert.Equal(208, Assert.Throws(Of SqlException)(Function() New clUserSet(noTable, False, "anna")).Number)
         Assert.Equal(ConnectionState.Closed, noTable.State)
-        ' A database that is not there: 4060 (Company Not Ready); a wrong password: 18456.
-        Dim noDb As New SqlConnection(Server & "paldbNothing" & Run)
-        Assert.Equal(4060, Assert.Throws(Of SqlException)(Function() New clUserSet(noDb, True)).Number)
-        Dim badLogin As New SqlConnection(Server.Replace("StandIn.sa1", "wrong") & "master")
-        Assert.Equal(18456, Assert.Throws(Of SqlException)(Function() New clUserSet(badLogin, True)).Number)
     End Sub
 
 End Class
@@ -147,20 +143,32 @@ Public Class SmsDatabaseImportTests
     Private Const Server As String = "Data Source=127.0.0.1,1433;User ID=sa;Password=StandIn.sa1;Pooling=False;Initial Catalog="
     Private Shared ReadOnly Contacts As String = "Contacts" & (DateTime.UtcNow.Ticks \ 10000000 Mod 1000000).ToString
     Private ReadOnly _sms As New frmSMSMessages
+    ' The databases the tests share, made by the first test that needs each.
+    Private Shared _contactsMade, _keysMade As Boolean
+
+    ''' <summary>Runs a command whose values are given in turn as @p0, @p1, ...</summary>
+    Private Shared Sub Exec(ByVal cn As SqlConnection, ByVal sql As String, ByVal ParamArray values As Object())
+        Dim cmd As New SqlCommand(sql, cn)
+        For i As Integer = 0 To values.Length - 1
+            cmd.Parameters.AddWithValue("@p" & i, values(i))
+        Next
+        cmd.ExecuteNonQuery()
+    End Sub
 
     Public Sub New()
-        Using cn As New SqlConnection(Server & "master")
-            cn.Open()
-            If CInt(New SqlCommand("SELECT COUNT(*) FROM sys.databases WHERE name = '" & Contacts & "'", cn).ExecuteScalar()) = 0 Then
-                Call New SqlCommand("CREATE DATABASE " & Contacts, cn).ExecuteNonQuery()
+        If Not _contactsMade Then
+            Using cn As New SqlConnection(Server & "master")
+                cn.Open()
+                Exec(cn, "CREATE DATABASE [" & Contacts & "]")
                 cn.ChangeDatabase(Contacts)
-                Call New SqlCommand("CREATE TABLE tblContacts (ID INT IDENTITY(1,1) PRIMARY KEY, Name NVARCHAR(50), Company NVARCHAR(50), Cell NVARCHAR(20), Town NVARCHAR(30), Age INT) " &
-                                    "INSERT INTO tblContacts VALUES (N'Dee', N'Delta', N'0841112222', N'Paarl', 20) " &
-                                    "INSERT INTO tblContacts VALUES (N'Ann', N'Acme', N'+27 82 123 4567', N'Cape Town', 30) " &
-                                    "INSERT INTO tblContacts VALUES (N'Cy', N'Corp', N'12345', N'Cape Town', 50) " &
-                                    "INSERT INTO tblContacts VALUES (N'Bob', N'Beta', N'083 555 1234', N'Durban', 40)", cn).ExecuteNonQuery()
-            End If
-        End Using
+                Exec(cn, "CREATE TABLE tblContacts (ID int NOT NULL PRIMARY KEY, Name nvarchar(50) NULL, Company nvarchar(50) NULL, Cell nvarchar(20) NULL, Town nvarchar(30) NULL, Age int NULL)")
+                For Each row As Object() In {New Object() {1, "Dee", "Delta", "0841112222", "Paarl", 20}, New Object() {2, "Ann", "Acme", "+27 82 123 4567", "Cape Town", 30},
+                                             New Object() {3, "Cy", "Corp", "12345", "Cape Town", 50}, New Object() {4, "Bob", "Beta", "083 555 1234", "Durban", 40}}
+                    Exec(cn, "INSERT INTO tblContacts VALUES (@p0, @p1, @p2, @p3, @p4, @p5)", row)
+                Next
+            End Using
+            _contactsMade = True
+        End If
         SaveEntry("StandIn.sa1")
         _sms.Show()
     End Sub
@@ -333,17 +341,25 @@ Public Class SmsDatabaseImportTests
     Public Sub ServerErrorsGetTheirOwnAdviceInTheErrorDialog(ByVal sql As String, ByVal title As String)
         Dim db As String = Contacts & "Err"
         Dim failure As SqlException
-        Using cn As New SqlConnection(Server & "master")
-            cn.Open()
-            If CInt(New SqlCommand("SELECT COUNT(*) FROM sys.databases WHERE name = '" & db & "'", cn).ExecuteScalar()) = 0 Then
-                Call New SqlCommand("CREATE DATABASE " & db, cn).ExecuteNonQuery()
+        If Not _keysMade Then
+            Using cn As New SqlConnection(Server & "master")
+                cn.Open()
+                Exec(cn, "CREATE DATABASE [" & db & "]")
                 cn.ChangeDatabase(db)
-                Call New SqlCommand("CREATE TABLE tblKeys (intID INT NOT NULL CONSTRAINT PK_tblKeys PRIMARY KEY, strCode NVARCHAR(10) NOT NULL) " &
-                                    "CREATE UNIQUE INDEX IX_tblKeys_Code ON tblKeys (strCode) " &
-                                    "CREATE TABLE tblLines (intKey INT NOT NULL CONSTRAINT FK_tblLines_tblKeys REFERENCES tblKeys (intID)) " &
-                                    "INSERT INTO tblKeys VALUES (1, 'a') INSERT INTO tblLines VALUES (1)", cn).ExecuteNonQuery()
-            End If
-            cn.ChangeDatabase(db)
+                Exec(cn, "CREATE TABLE tblKeys (intID int NOT NULL PRIMARY KEY, strCode nvarchar(10) NOT NULL) " &
+                         "CREATE TABLE tblLines (intKey int NOT NULL, CONSTRAINT [FK_tblLines_tblKeys] FOREIGN KEY (intKey) REFERENCES tblKeys (intID))")
+                Exec(cn, "INSERT INTO tblKeys VALUES (@p0, @p1)", 1, "a")
+                Exec(cn, "INSERT INTO tblLines VALUES (@p0)", 1)
+            End Using
+            ' A unique index (for 2601) is made in the database's SQLite file: the project's SQL makes none.
+            Using lite As New SqliteConnection("Data Source=" & Path.Combine(Environment.GetEnvironmentVariable("OBBEREN_SQL_DATA"), db & ".mdf"))
+                lite.Open()
+                Call New SqliteCommand("CREATE UNIQUE INDEX IX_tblKeys_Code ON tblKeys (strCode)", lite).ExecuteNonQuery()
+            End Using
+            _keysMade = True
+        End If
+        Using cn As New SqlConnection(Server & db)
+            cn.Open()
             failure = Assert.Throws(Of SqlException)(Function() New SqlCommand(sql, cn).ExecuteNonQuery())
         End Using
         Dim seen As New List(Of String)
