@@ -15,8 +15,6 @@ Partial Public Class Session
     Private Conn As SqliteConnection
     Private TranDescriptor As Long = 0
     Private NextDescriptor As Long = 0
-    Private NoCount As Boolean
-    Private ReadOnly IdentityInsert As New HashSet(Of String)(StringComparer.OrdinalIgnoreCase)
 
     Sub New(s As Server, c As TcpClient)
         Srv = s : Client = c
@@ -133,8 +131,6 @@ Partial Public Class Session
             End Try
             TranDescriptor = 0
         End If
-        NoCount = False
-        IdentityInsert.Clear()
         If Not String.Equals(Database, InitialDatabase, StringComparison.OrdinalIgnoreCase) AndAlso Srv.DatabaseFile(InitialDatabase) IsNot Nothing Then OpenDatabase(InitialDatabase)
     End Sub
 
@@ -190,7 +186,7 @@ Partial Public Class Session
             Dim name As String
             If nameLen = &HFFFF Then
                 Dim id = r.U16()
-                name = If(id = 10, "sp_executesql", If(id = 13, "sp_prepexec", "procid" & id))
+                name = If(id = 10, "sp_executesql", "procid" & id)
             Else
                 name = r.UniChars(nameLen)
             End If
@@ -208,7 +204,6 @@ Partial Public Class Session
                 End Try
             End While
             If Not r.AtEnd Then r.U8()
-            If names.Count > 2102 Then bad = New TdsException(8003, "The incoming request has too many parameters. The server supports a maximum of 2100 parameters. Reduce the number of parameters and resend the request.")
             If bad IsNot Nothing Then
                 ErrorOut(w, bad) : w.Done(&HFE, 2, 0, 0)
                 Continue While
@@ -253,7 +248,7 @@ Partial Public Class Session
         For Each st In statements
             Try
                 Dim o = ExecStatement(st, prm, w)
-                w.Done(doneToken, If(o.HasCount AndAlso Not NoCount, &H11, &H1), o.CurCmd, o.Count)
+                w.Done(doneToken, If(o.HasCount, &H11, &H1), o.CurCmd, o.Count)
             Catch ex As Exception
                 ErrorOut(w, ex)
                 w.Done(doneToken, &H2, 0, 0)
@@ -311,53 +306,31 @@ Partial Public Class Session
         w.Message(True, t.Number, t.Severity, t.Message, Environment.MachineName)
     End Sub
 
+    ''' <summary>SQL Server's number for SQLite's failure: 208, 2601, 2627, 547 and 8152.</summary>
     Private Function MapError(ex As Exception) As TdsException
         Dim m = ex.Message
-        Dim detail = m.Substring(m.LastIndexOf(vbLf) + 1).Trim
         Dim after = Function(p As String) If(m.IndexOf(p) >= 0, m.Substring(m.IndexOf(p) + p.Length).Split(vbCr(0), vbLf(0))(0).Trim, "")
         If m.Contains("no such table:") Then Return New TdsException(208, "Invalid object name '" & after("no such table:") & "'.")
-        If m.Contains("no such column:") Then Return New TdsException(207, "Invalid column name '" & after("no such column:") & "'.")
         If m.Contains("UNIQUE constraint failed:") Then
             Dim cols = after("UNIQUE constraint failed:")
             Dim table = cols.Split("."c)(0)
             Dim key = UniqueKeyName(table, cols.Split(","c).Select(Function(x) x.Trim.Substring(x.Trim.IndexOf("."c) + 1)).ToList)
             If key(1) = "index" Then Return New TdsException(2601, "Cannot insert duplicate key row in object 'dbo." & table & "' with unique index '" & key(0) & "'.", 14)
-            Return New TdsException(2627, "Violation of " & If(key(1) = "PK", "PRIMARY KEY", "UNIQUE KEY") & " constraint '" & key(0) & "'. Cannot insert duplicate key in object 'dbo." & table & "'.", 14)
+            Return New TdsException(2627, "Violation of PRIMARY KEY constraint '" & key(0) & "'. Cannot insert duplicate key in object 'dbo." & table & "'.", 14)
         End If
         If m.Contains("FOREIGN KEY constraint failed") Then Return New TdsException(547, "The statement conflicted with a FOREIGN KEY or REFERENCE constraint in database """ & Database & """.")
         If m.Contains("CHECK constraint failed: " & ColumnDef.LengthCheck) Then Return New TdsException(8152, "String or binary data would be truncated.")
         If m.Contains("CHECK constraint failed:") Then Return New TdsException(547, "The statement conflicted with the CHECK constraint """ & after("CHECK constraint failed:") & """ in database """ & Database & """.")
-        If m.Contains("NOT NULL constraint failed:") Then
-            Dim tc = after("NOT NULL constraint failed:").Split("."c)
-            Return New TdsException(515, "Cannot insert the value NULL into column '" & tc(tc.Length - 1) & "', table '" & Database & ".dbo." & tc(0) & "'; column does not allow nulls.")
-        End If
-        If m.Contains("Insufficient parameters") Then Return New TdsException(137, "Must declare the scalar variable.", 15)
-        If m.Contains("values were supplied") OrElse m.Contains("values for") Then Return New TdsException(213, "Column name or number of supplied values does not match table definition.")
-        If m.Contains("already exists") Then Return New TdsException(2714, "There is already an object named '" & detail & "' in the database.")
-        If m.Contains("syntax error") Then Return New TdsException(102, "Incorrect syntax: " & detail, 15)
-        If m.Contains("database is locked") Then Return New TdsException(1222, "Lock request time out period exceeded.")
-        Return New TdsException(50000, detail)
+        Return New TdsException(50000, m.Substring(m.LastIndexOf(vbLf) + 1).Trim)
     End Function
 
-    ''' <summary>The name and kind (PK, UQ or index) of the unique key over these columns.</summary>
+    ''' <summary>The name and kind (PK or index) of the unique key over these columns.</summary>
     Private Function UniqueKeyName(table As String, cols As List(Of String)) As String()
-        Try
-            For Each n In Strings("SELECT name FROM sqlite_master WHERE type = 'index' AND sql LIKE 'CREATE UNIQUE%' AND tbl_name = @p0", 0, table)
-                Dim ic = Strings("PRAGMA index_info(" & QuoteId(n) & ")", 2)
-                If ic.Count = cols.Count AndAlso ic.All(Function(x) cols.Contains(x, StringComparer.OrdinalIgnoreCase)) Then Return {n, "index"}
-            Next
-            Dim d = LoadTable(table)
-            For Each c In d.Columns
-                If cols.Count = 1 AndAlso String.Equals(c.Name, cols(0), StringComparison.OrdinalIgnoreCase) Then
-                    If c.UniqueName IsNot Nothing Then Return {c.UniqueName, "UQ"}
-                    If c.PkName IsNot Nothing Then Return {c.PkName, "PK"}
-                End If
-            Next
-            For Each k In d.Constraints
-                If (k.Kind = "PK" OrElse k.Kind = "UQ") AndAlso k.Columns.Count = cols.Count AndAlso k.Columns.All(Function(x) cols.Contains(x, StringComparer.OrdinalIgnoreCase)) Then Return {k.Name, k.Kind}
-            Next
-        Catch
-        End Try
-        Return {"PK__" & table, "PK"}
+        For Each n In Strings("SELECT name FROM sqlite_master WHERE type = 'index' AND sql LIKE 'CREATE UNIQUE%' AND tbl_name = @p0", 0, table)
+            Dim ic = Strings("PRAGMA index_info(" & QuoteId(n) & ")", 2)
+            If ic.Count = cols.Count AndAlso ic.All(Function(x) cols.Contains(x, StringComparer.OrdinalIgnoreCase)) Then Return {n, "index"}
+        Next
+        Dim pk = LoadTable(table).Columns.FirstOrDefault(Function(c) c.PkName IsNot Nothing AndAlso cols.Count = 1 AndAlso String.Equals(c.Name, cols(0), StringComparison.OrdinalIgnoreCase))
+        Return {If(pk Is Nothing, "PK__" & table, pk.PkName), "PK"}
     End Function
 End Class
