@@ -257,7 +257,7 @@ Partial Public Class Session
             NonQuery("DELETE FROM temp." & QuoteId(v))
             For Each r In rows
                 Dim ps = String.Join(",", Enumerable.Range(0, r.Length).Select(Function(x) "@p" & x))
-                NonQuery("INSERT INTO temp." & QuoteId(v) & " VALUES (" & ps & ")", r.Select(Function(x) SqliteValue(x)).ToArray)
+                NonQuery("INSERT INTO temp." & QuoteId(v) & " VALUES (" & ps & ")", r)
             Next
         Next
     End Sub

@@ -267,7 +267,6 @@ Partial Public Class Session
                 Case 5 : BeginTran(w)
                 Case 7 : EndTran(w, True)
                 Case 8 : EndTran(w, False)
-                Case 9
                 Case Else : Throw New TdsException(3902, "This transaction manager request is not supported.")
             End Select
             w.Done(&HFD, 0, 0, 0)

@@ -44,19 +44,10 @@ Partial Public Class Session
         cmd.CommandText = sql
         For Each kv In prm
             If sql.IndexOf(kv.Key, StringComparison.OrdinalIgnoreCase) >= 0 Then
-                cmd.Parameters.Add(New SqliteParameter(kv.Key, SqliteValue(kv.Value)))
+                cmd.Parameters.Add(New SqliteParameter(kv.Key, kv.Value))
             End If
         Next
         Return cmd
-    End Function
-
-    ''' <summary>How a .NET value from the client is stored in SQLite.</summary>
-    Public Shared Function SqliteValue(v As Object) As Object
-        If v Is Nothing OrElse TypeOf v Is DBNull Then Return DBNull.Value
-        If TypeOf v Is Boolean Then Return If(CBool(v), 1L, 0L)
-        If TypeOf v Is DateTime Then Return CDate(v).ToString("yyyy-MM-dd HH:mm:ss.fff", Globalization.CultureInfo.InvariantCulture)
-        If TypeOf v Is Decimal Then Return CDbl(v)
-        Return v
     End Function
 
     ''' <summary>The statement in SQLite's words; variables are matched without regard to case, as

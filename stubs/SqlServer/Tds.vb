@@ -13,7 +13,7 @@ End Class
 ''' <summary>A result column: its name and the SQL Server type it is sent as.</summary>
 Public Class TdsColumn
     Public Name As String
-    ''' <summary>int, bigint, smallint, tinyint, bit, float, decimal, datetime, uniqueidentifier, nvarchar, varbinary</summary>
+    ''' <summary>int, bigint, smallint, tinyint, bit, decimal, datetime, nvarchar</summary>
     Public SqlType As String
     Public Scale As Integer
     Public [Long] As Boolean
@@ -102,9 +102,6 @@ Public Class TdsReader
     Public Function I32() As Integer
         Pos += 4 : Return BitConverter.ToInt32(Data, Pos - 4)
     End Function
-    Public Function U32() As Long
-        Pos += 4 : Return BitConverter.ToUInt32(Data, Pos - 4)
-    End Function
     Public Function I64() As Long
         Pos += 8 : Return BitConverter.ToInt64(Data, Pos - 8)
     End Function
@@ -137,133 +134,27 @@ Public Class TdsReader
         Return descriptor
     End Function
 
-    ''' <summary>Reads a TYPE_INFO and the value after it, as a .NET value (DBNull for NULL).</summary>
+    ''' <summary>Reads a TYPE_INFO and the value after it, as a .NET value (DBNull for NULL): the
+    ''' parameter types that the suite sends, INTN (int), BITN (bit) and NVARCHAR up to 4000.</summary>
     Public Function TypedValue() As Object
         Dim t = U8()
         Select Case t
-            Case &H30 : Return CLng(U8())
-            Case &H34 : Return CLng(BitConverter.ToInt16(Bytes(2), 0))
-            Case &H38 : Return CLng(I32())
-            Case &H7F : Return I64()
-            Case &H32 : Return CLng(U8())
-            Case &H3B : Return CDbl(BitConverter.ToSingle(Bytes(4), 0))
-            Case &H3E : Return BitConverter.ToDouble(Bytes(8), 0)
-            Case &H3D : Return DateTimeFromTds(I32(), U32())
-            Case &H3A : Return New DateTime(1900, 1, 1).AddDays(U16()).AddMinutes(U16())
-            Case &H3C : Return MoneyFromTds(8)
-            Case &H7A : Return MoneyFromTds(4)
-            Case &H26, &H68, &H6D, &H6F, &H6E, &H24
+            Case &H26, &H68
                 U8()
-                Dim n = U8()
-                If n = 0 Then Return DBNull.Value
-                Select Case t
-                    Case &H26, &H68
-                        Select Case n
-                            Case 1 : Return CLng(U8())
-                            Case 2 : Return CLng(BitConverter.ToInt16(Bytes(2), 0))
-                            Case 4 : Return CLng(I32())
-                            Case Else : Return I64()
-                        End Select
-                    Case &H6D
-                        If n = 4 Then Return CDbl(BitConverter.ToSingle(Bytes(4), 0))
-                        Return BitConverter.ToDouble(Bytes(8), 0)
-                    Case &H6F
-                        If n = 4 Then Return New DateTime(1900, 1, 1).AddDays(U16()).AddMinutes(U16())
-                        Return DateTimeFromTds(I32(), U32())
-                    Case &H6E
-                        Return MoneyFromTds(n)
-                    Case Else
-                        Return New Guid(Bytes(16))
+                Select Case U8()
+                    Case 0 : Return DBNull.Value
+                    Case 1 : Return CLng(U8())
+                    Case 4 : Return CLng(I32())
+                    Case 8 : Return I64()
                 End Select
-            Case &H6A, &H6C
-                U8() : U8()
-                Dim scale = U8()
-                Dim n = U8()
-                If n = 0 Then Return DBNull.Value
-                Dim sign = U8()
-                Dim mag = Bytes(n - 1)
-                Dim v As Decimal = 0
-                For i = mag.Length - 1 To 0 Step -1
-                    v = v * 256D + mag(i)
-                Next
-                v = v / CDec(Math.Pow(10, scale))
-                Return If(sign = 0, -v, v)
-            Case &H28
-                Dim n = U8()
-                If n = 0 Then Return DBNull.Value
-                Dim b = Bytes(3)
-                Return New DateTime(1, 1, 1).AddDays(b(0) Or (CInt(b(1)) << 8) Or (CInt(b(2)) << 16))
-            Case &H29, &H2A, &H2B
-                Dim scale = U8()
-                Dim n = U8()
-                If n = 0 Then Return DBNull.Value
-                Dim b = Bytes(n)
-                Dim tlen = If(scale <= 2, 3, If(scale <= 4, 4, 5))
-                Dim ticks As Long = 0
-                For i = tlen - 1 To 0 Step -1
-                    ticks = ticks * 256 + b(i)
-                Next
-                ticks = CLng(ticks * Math.Pow(10, 7 - scale))
-                If t = &H29 Then Return New DateTime(ticks)
-                Dim days = b(tlen) Or (CInt(b(tlen + 1)) << 8) Or (CInt(b(tlen + 2)) << 16)
-                Return New DateTime(1, 1, 1).AddDays(days).AddTicks(ticks)
-            Case &HE7, &HA7, &HEF, &HAF, &HA5, &HAD
-                Dim maxLen = U16()
-                If t <> &HA5 AndAlso t <> &HAD Then Bytes(5)
-                Dim raw As Byte()
-                If maxLen = &HFFFF Then
-                    raw = Plp()
-                Else
-                    Dim n = U16()
-                    If n = &HFFFF Then Return DBNull.Value
-                    raw = Bytes(n)
-                End If
-                If raw Is Nothing Then Return DBNull.Value
-                Return TextOf(t, raw)
-            Case &H63, &H23, &H22
-                I32()
-                If t <> &H22 Then Bytes(5)
-                Dim n = I32()
-                If n = -1 Then Return DBNull.Value
-                Return TextOf(t, Bytes(n))
-            Case Else
-                Throw New TdsException(8016, "The incoming RPC request has a parameter of a type that this server does not support (0x" & Hex(t) & ").")
+            Case &HE7
+                If U16() = &HFFFF Then Exit Select
+                Bytes(5)
+                Dim n = U16()
+                If n = &HFFFF Then Return DBNull.Value
+                Return Encoding.Unicode.GetString(Bytes(n))
         End Select
-    End Function
-
-    Private Function TextOf(t As Byte, raw As Byte()) As Object
-        Select Case t
-            Case &HE7, &HEF, &H63 : Return Encoding.Unicode.GetString(raw)
-            Case &HA7, &HAF, &H23 : Return Encoding.GetEncoding(1252).GetString(raw)
-            Case Else : Return raw
-        End Select
-    End Function
-
-    Private Function Plp() As Byte()
-        Dim total = I64()
-        If total = -1 Then Return Nothing
-        Dim ms As New MemoryStream
-        Do
-            Dim n = I32()
-            If n = 0 Then Exit Do
-            ms.Write(Data, Pos, n) : Pos += n
-        Loop
-        Return ms.ToArray
-    End Function
-
-    Private Function MoneyFromTds(n As Integer) As Decimal
-        Dim v As Long
-        If n = 4 Then
-            v = I32()
-        Else
-            Dim hi As Long = I32()
-            v = (hi << 32) Or U32()
-        End If
-        Return CDec(v) / 10000D
-    End Function
-
-    Public Shared Function DateTimeFromTds(days As Integer, ticks As Long) As DateTime
-        Return New DateTime(1900, 1, 1).AddDays(days).AddMilliseconds(Math.Round(ticks * 10 / 3.0))
+        Throw New TdsException(8016, "The incoming RPC request has a parameter of a type that this server does not support (0x" & Hex(t) & ").")
     End Function
 End Class
 
@@ -345,11 +236,8 @@ Public Class TdsWriter
                 Case "smallint" : U8(&H26) : U8(2)
                 Case "tinyint" : U8(&H26) : U8(1)
                 Case "bit" : U8(&H68) : U8(1)
-                Case "float" : U8(&H6D) : U8(8)
                 Case "datetime" : U8(&H6F) : U8(8)
-                Case "uniqueidentifier" : U8(&H24) : U8(16)
                 Case "decimal" : U8(&H6A) : U8(17) : U8(38) : U8(c.Scale)
-                Case "varbinary" : U8(&HA5) : U16(If(c.Long, &HFFFF, 8000))
                 Case Else : U8(&HE7) : U16(If(c.Long, &HFFFF, 8000)) : Raw(Collation)
             End Select
             BVarChar(c.Name)
@@ -366,7 +254,7 @@ Public Class TdsWriter
     Private Sub Value(c As TdsColumn, v As Object)
         Dim isNull = v Is Nothing OrElse TypeOf v Is DBNull
         Select Case c.SqlType
-            Case "int", "bigint", "smallint", "tinyint", "bit", "float", "datetime", "uniqueidentifier", "decimal"
+            Case "int", "bigint", "smallint", "tinyint", "bit", "datetime", "decimal"
                 If isNull Then U8(0) : Return
         End Select
         Select Case c.SqlType
@@ -375,13 +263,11 @@ Public Class TdsWriter
             Case "smallint" : U8(2) : U16(CInt(v))
             Case "tinyint" : U8(1) : U8(CInt(v))
             Case "bit" : U8(1) : U8(If(CBool(v), 1, 0))
-            Case "float" : U8(8) : Raw(BitConverter.GetBytes(CDbl(v)))
             Case "datetime"
                 Dim d = CDate(v)
                 Dim days = CInt((d.Date - New DateTime(1900, 1, 1)).TotalDays)
                 Dim ticks = CLng(Math.Round(d.TimeOfDay.TotalMilliseconds * 0.3))
                 U8(8) : I32(days) : Raw(BitConverter.GetBytes(CUInt(ticks)))
-            Case "uniqueidentifier" : U8(16) : Raw(CType(v, Guid).ToByteArray)
             Case "decimal"
                 Dim d = CDec(v)
                 Dim scaled = Decimal.Round(d * CDec(Math.Pow(10, c.Scale)))
@@ -389,14 +275,7 @@ Public Class TdsWriter
                 U8(17) : U8(If(scaled < 0, 0, 1))
                 I32(bits(0)) : I32(bits(1)) : I32(bits(2)) : I32(0)
             Case Else
-                Dim b As Byte()
-                If isNull Then
-                    b = Nothing
-                ElseIf c.SqlType = "varbinary" Then
-                    b = CType(v, Byte())
-                Else
-                    b = Encoding.Unicode.GetBytes(CStr(v))
-                End If
+                Dim b = If(isNull, Nothing, Encoding.Unicode.GetBytes(CStr(v)))
                 If c.Long Then
                     If b Is Nothing Then I64(-1) : Return
                     I64(b.Length)
