@@ -8,7 +8,7 @@ Public Module mSystemVariables
     Public cn As New SqlConnection                  ' The company database connection (cUser); the gateway calls close it when open.
     Public ErrorDialog As New frmErrorDialog        ' The one error dialog every screen shows its errors in.
     Public PL_ProductVersion As String = My.Application.Info.Version.ToString()   ' The program's version (About)
-    Public PL_NameCustomer As String = ""           ' The customer the licence is registered to.
+    Public PL_NameCustomer As String = "customer"   ' The word for a customer in the error dialog's advice.
     Friend PL_oCurrentUser As New cUser             ' The logged in user.
 
 End Module
