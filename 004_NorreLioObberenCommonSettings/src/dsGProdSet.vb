@@ -1,6 +1,6 @@
 ''' <summary>
 ''' Typed DataSet of the install and lease GUID files (clProdSet). Only the members the settings
-''' classes call: the table, its New and Add row methods, and each column with its Is...Null.
+''' classes call: the table, its New and Add row methods, each column, and IsGUIDNull.
 ''' </summary>
 Public Class dsGProdSet
     Inherits DataSet
@@ -58,9 +58,6 @@ Public Class dsGProdSet
                 Me("Set1") = value
             End Set
         End Property
-        Public Function IsSet1Null() As Boolean
-            Return IsNull("Set1")
-        End Function
 
         Public Property Set2() As String
             Get
@@ -70,9 +67,6 @@ Public Class dsGProdSet
                 Me("Set2") = value
             End Set
         End Property
-        Public Function IsSet2Null() As Boolean
-            Return IsNull("Set2")
-        End Function
 
         Public Property Set3() As String
             Get
@@ -82,9 +76,6 @@ Public Class dsGProdSet
                 Me("Set3") = value
             End Set
         End Property
-        Public Function IsSet3Null() As Boolean
-            Return IsNull("Set3")
-        End Function
 
         Public Property Set4() As String
             Get
@@ -94,9 +85,6 @@ Public Class dsGProdSet
                 Me("Set4") = value
             End Set
         End Property
-        Public Function IsSet4Null() As Boolean
-            Return IsNull("Set4")
-        End Function
 
         Public Property Set5() As String
             Get
@@ -106,9 +94,6 @@ Public Class dsGProdSet
                 Me("Set5") = value
             End Set
         End Property
-        Public Function IsSet5Null() As Boolean
-            Return IsNull("Set5")
-        End Function
 
         Public Property Set6() As String
             Get
@@ -118,9 +103,6 @@ Public Class dsGProdSet
                 Me("Set6") = value
             End Set
         End Property
-        Public Function IsSet6Null() As Boolean
-            Return IsNull("Set6")
-        End Function
     End Class
 
 End Class

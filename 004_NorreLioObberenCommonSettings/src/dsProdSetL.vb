@@ -1,7 +1,6 @@
 ''' <summary>
 ''' Typed DataSet of the lease file of Business and Enterprise (clProdSet). Only the members the
-''' settings classes call: the table, its New and Add row methods, and each column with its
-''' Is...Null.
+''' settings classes call: the table, its New and Add row methods, each column, and IsProdIDNull.
 ''' </summary>
 Public Class dsProdSetL
     Inherits DataSet
@@ -59,9 +58,6 @@ Public Class dsProdSetL
                 Me("Set1") = value
             End Set
         End Property
-        Public Function IsSet1Null() As Boolean
-            Return IsNull("Set1")
-        End Function
 
         Public Property Set2() As String
             Get
@@ -71,9 +67,6 @@ Public Class dsProdSetL
                 Me("Set2") = value
             End Set
         End Property
-        Public Function IsSet2Null() As Boolean
-            Return IsNull("Set2")
-        End Function
 
         Public Property Set3() As String
             Get
@@ -83,9 +76,6 @@ Public Class dsProdSetL
                 Me("Set3") = value
             End Set
         End Property
-        Public Function IsSet3Null() As Boolean
-            Return IsNull("Set3")
-        End Function
 
         Public Property Set4() As String
             Get
@@ -95,9 +85,6 @@ Public Class dsProdSetL
                 Me("Set4") = value
             End Set
         End Property
-        Public Function IsSet4Null() As Boolean
-            Return IsNull("Set4")
-        End Function
 
         Public Property Set5() As String
             Get
@@ -107,9 +94,6 @@ Public Class dsProdSetL
                 Me("Set5") = value
             End Set
         End Property
-        Public Function IsSet5Null() As Boolean
-            Return IsNull("Set5")
-        End Function
 
         Public Property Set6() As String
             Get
@@ -119,9 +103,6 @@ Public Class dsProdSetL
                 Me("Set6") = value
             End Set
         End Property
-        Public Function IsSet6Null() As Boolean
-            Return IsNull("Set6")
-        End Function
 
         Public Property Set7() As String
             Get
@@ -131,9 +112,6 @@ Public Class dsProdSetL
                 Me("Set7") = value
             End Set
         End Property
-        Public Function IsSet7Null() As Boolean
-            Return IsNull("Set7")
-        End Function
 
         Public Property Set8() As String
             Get
@@ -143,9 +121,6 @@ Public Class dsProdSetL
                 Me("Set8") = value
             End Set
         End Property
-        Public Function IsSet8Null() As Boolean
-            Return IsNull("Set8")
-        End Function
     End Class
 
 End Class
