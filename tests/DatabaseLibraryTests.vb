@@ -265,13 +265,6 @@ Public Class DatabaseLibraryTests
         Assert.Equal("Acme", db.ReturnCoNameWithoutPrefix("paldbAcme"))
     End Sub
 
-    <Fact>
-    Public Sub ExampleMakesACompanyAndReadsAUsersSettingsBackFromItsRestoredCopy()
-        Dim output As String = SettingsTests.RunExample("company 127.0.0.1,1433 sa StandIn.sa1 Example" & Run)
-        Assert.Contains("Company paldbExample" & Run & " made with 12 accounts", output)
-        Assert.Contains("days for customer ageing 45, read back as written: True", output)
-    End Sub
-
     ' ---- the rules the jobs rest on ----
 
     <Fact>

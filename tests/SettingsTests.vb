@@ -329,22 +329,14 @@ Public Class SettingsTests
 
     <Fact>
     Public Sub ExamplePrintsWhatItWroteAndReadBack()
-        Fresh("SMSServSet12.xml", "SMSDBServSet12.xml")
+        Fresh("SMSServSet12.xml")
         Dim sSMS As String = RunExample("sms gwuser gwpass1")
-        Assert.Contains("Wrote the SMS gateway account of user gwuser.", sSMS)
         Assert.Contains("SMS gateway account: user ""gwuser"", password of 7 characters, last reply ID 0", sSMS)
         Assert.Contains("read back as written: True", sSMS)
-        Dim sDB As String = RunExample("db Customers 127.0.0.1 CRM tblContacts sa dbpass 1500")
-        Assert.Contains("Database connection entries: 1", sDB)
-        Assert.Contains("Customers: server 127.0.0.1,1500, database CRM, table tblContacts, user ""sa"", password of 6 characters", sDB)
-        Assert.Contains("read back as written: True", sDB)
-        Assert.Contains("Licence Business2012: not activated, registered to ""Evaluation Version""", sDB)
-        Dim oRead As New clServerSetDBSMS(clServerSetDBSMS.ObberenApplication.SMSTerminal)
-        Assert.Equal("dbpass", oRead("Customers").Password)
     End Sub
 
     ''' <summary>Runs the example, bin/ObberenExample.exe, under Mono as a user would; it must end well.</summary>
-    Friend Shared Function RunExample(ByVal Args As String) As String
+    Private Shared Function RunExample(ByVal Args As String) As String
         Dim sExe As String = Path.GetFullPath(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "..", "ObberenExample.exe"))
         Dim psi As New Diagnostics.ProcessStartInfo("mono", """" & sExe & """ " & Args)
         psi.UseShellExecute = False

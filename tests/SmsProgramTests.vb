@@ -177,12 +177,6 @@ Public Class SmsProgramTests
     End Function
 
     <Fact>
-    Public Sub ErrorDialogShowsTheTitleAndAdviceOfTheException()
-        Dim ex As New SMSGatewayException("Username / Password failure.")
-        Assert.Equal({"An Error has been Detected", ex.ErrorTitle, "Username / Password failure.", ex.Resolve, False}, ErrorDialogFor(ex))
-    End Sub
-
-    <Fact>
     Public Sub ErrorReportStartsFromAndSavesTheReportChoices()
         Dim choices As New clGlobalSet(clGlobalSet.ObberenApplication.SMS2012)
         choices.ErrorSendProductKey = True
@@ -275,6 +269,79 @@ Public Class SmsProgramTests
         Dim seen As Object() = ErrorDialogFor(ex)
         Assert.Equal({caption, title, ex.Message, canReport}, {seen(0), seen(1), seen(2), seen(4)})
         Assert.NotEmpty(CStr(seen(3)))
+    End Sub
+
+End Class
+
+''' <summary>
+''' The SMS program started as a user starts it, mono bin/ObberenSMS.exe on the tests' display;
+''' its windows are seen and clicked through xdotool.
+''' </summary>
+Public Class SmsProgramStartTests
+    Implements IDisposable
+
+    Private ReadOnly _bin As String = Path.GetFullPath(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, ".."))
+    Private ReadOnly _before As String() = XDoTool("search --onlyvisible --maxdepth 1 --name .*")
+    Private ReadOnly _program As Diagnostics.Process = Diagnostics.Process.Start(New Diagnostics.ProcessStartInfo("mono", """" & Path.Combine(_bin, "ObberenSMS.exe") & """") With {.UseShellExecute = False})
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        _program.Kill()
+        _program.Dispose()
+    End Sub
+
+    ''' <summary>Runs xdotool; returns the lines it prints.</summary>
+    Private Shared Function XDoTool(ByVal args As String) As String()
+        Using p As Diagnostics.Process = Diagnostics.Process.Start(New Diagnostics.ProcessStartInfo("xdotool", args) With {.UseShellExecute = False, .RedirectStandardOutput = True})
+            Dim lines As String() = p.StandardOutput.ReadToEnd().Split({vbLf}, StringSplitOptions.RemoveEmptyEntries)
+            p.WaitForExit()
+            Return lines
+        End Using
+    End Function
+
+    <Fact>
+    Public Sub ProgramShowsTheSplashThenTheMainWindow()
+        ' Each new window on show, by its title, or by its size when it has none.
+        Dim seen As New List(Of String)
+        Dim main As String = New frmMain().Text
+        For i As Integer = 1 To 100
+            For Each id As String In XDoTool("search --onlyvisible --maxdepth 1 --name .*").Except(_before)
+                Dim name As String = XDoTool("getwindowname " & id).FirstOrDefault()
+                If name Is Nothing Then name = String.Join("x", XDoTool("getwindowgeometry --shell " & id).Where(Function(l) l.StartsWith("WIDTH=") OrElse l.StartsWith("HEIGHT=")).Select(Function(l) l.Split("="c)(1)))
+                If Not seen.Contains(name) Then seen.Add(name)
+            Next
+            If seen.Contains(main) Then Exit For
+            Threading.Thread.Sleep(100)
+        Next
+        Dim splash As System.Drawing.Size = New frmSplash().ClientSize
+        Assert.Equal({splash.Width & "x" & splash.Height, main}, seen)
+    End Sub
+
+    <Fact>
+    Public Sub CheckForUpdatesStartsTheUpdaterBesideTheProgram()
+        Dim probe As New frmMain
+        probe.Show()
+        Dim button As System.Drawing.Rectangle = probe.btnUpdates.Bounds
+        Dim click As String = " mousemove --window %1 " & (probe.ToolStrip1.Left + button.Left + button.Width \ 2) & " " & (probe.ToolStrip1.Top + button.Top + button.Height \ 2) & " click 1"
+        Dim search As String = "search --onlyvisible --name ""^" & probe.Text & "$"""
+        probe.Dispose()
+        Dim updater As String = Nothing
+        Dim updaterId As Integer
+        ' The click finds no button until the main window is up.
+        For i As Integer = 1 To 100
+            XDoTool(search & click)
+            Threading.Thread.Sleep(200)
+            For Each d As String In Directory.GetDirectories("/proc")
+                Dim line As String = ""
+                Try
+                    line = File.ReadAllText(Path.Combine(d, "cmdline")).Replace(ChrW(0), " ").Trim()
+                Catch ex As IOException
+                End Try
+                If line.Contains("ObberenUpdater.exe") Then updater = line : updaterId = CInt(Path.GetFileName(d))
+            Next
+            If updater IsNot Nothing Then Exit For
+        Next
+        If updater IsNot Nothing Then Diagnostics.Process.GetProcessById(updaterId).Kill()
+        Assert.EndsWith(Path.Combine(_bin, "ObberenUpdater.exe") & " 5 " & GetType(frmMain).Assembly.GetName().Version.Build & " 20", updater)
     End Sub
 
 End Class

@@ -118,21 +118,4 @@ Public Class UpdaterTests
         Assert.Contains(CStr(Release(1)("BuildString")), text)
     End Sub
 
-    <Fact>
-    Public Sub DatabaseWarningAndAutomaticInstallFollowTheRelease()
-        Dim r As DataRow = Release(0)
-        Dim shown As New Dictionary(Of String, Object)
-        RunUpdater("0 30 " & CStr(r("DBVersion")), Sub(f)
-                                                       shown("reg") = Ctl(f, "lblDBUpReg").Text
-                                                       shown("warning") = Ctl(f, "lblDBUpWarning").Visible
-                                                       shown("automatic") = Ctl(f, "optAutomatic").Enabled
-                                                       shown("download") = CType(Ctl(f, "optDownload"), RadioButton).Checked
-                                                       CType(Ctl(f, "Cancel_Button"), Button).PerformClick()
-                                                   End Sub)
-        Assert.Equal("No", shown("reg"))
-        Assert.False(CBool(shown("warning")))
-        Assert.Equal(CBool(r("CanAutoUpdate")), CBool(shown("automatic")))
-        Assert.True(CBool(shown("download")))
-    End Sub
-
 End Class

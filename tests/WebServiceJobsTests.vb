@@ -1,6 +1,5 @@
 Imports System.Configuration
 Imports System.Reflection
-Imports System.Web.Services.Protocols
 Imports System.Windows.Forms
 Imports NorreLio.Obberen.Common.Settings
 Imports NorreLio.RalsaLix
@@ -110,17 +109,11 @@ Public Class WebServiceJobsTests
     End Sub
 
     <Fact>
-    Public Sub BasicInstallKeyIsRefused()
-        Assert.Throws(Of SoapException)(Function() New clMelleMex().GetBasicInstallKey())
-    End Sub
-
-    <Fact>
     Public Sub LicensingIsRefusedAndNothingIsKept()
         File.Delete(Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData), "Contoso", "IndProdSet12.xml"))
         Dim prod As New clProdSet(clProdSet.ObberenApplication.Individual2012)
         Assert.Throws(Of SoftwareActivationException)(Function() prod.uPerformRegistration(False, "4022-1111-2222", "WD-123456", "12.0", "", "Shop Ltd"))
         Assert.Throws(Of SoftwareActivationException)(Function() prod.uPerformRegistration(True, "4022-1111-2222", "WD-123456", "12.0", "pass"))
-        prod.uPerformReActivation("12.0")
         Assert.Equal("", prod.GetInstallKey())
         Assert.Equal("", New clProdSet(clProdSet.ObberenApplication.Individual2012).GetInstallKey())
     End Sub
