@@ -307,7 +307,8 @@ Public Class SmsProgramStartTests
             For Each id As String In XDoTool("search --onlyvisible --maxdepth 1 --name .*").Except(_before)
                 Dim name As String = XDoTool("getwindowname " & id).FirstOrDefault()
                 If name Is Nothing Then name = String.Join("x", XDoTool("getwindowgeometry --shell " & id).Where(Function(l) l.StartsWith("WIDTH=") OrElse l.StartsWith("HEIGHT=")).Select(Function(l) l.Split("="c)(1)))
-                If Not seen.Contains(name) Then seen.Add(name)
+                ' (a window that closed in between has neither)
+                If name <> "" AndAlso Not seen.Contains(name) Then seen.Add(name)
             Next
             If seen.Contains(main) Then Exit For
             Threading.Thread.Sleep(100)

@@ -366,6 +366,7 @@ Public Class SmsDatabaseImportTests
         Dim owner As Form = _sms
         WithDialogs(Sub() mSystemVariables.ErrorDialog.Show(failure, owner), ReadErrorDialog(seen))
         Assert.Equal(title, seen(0))
+        Assert.DoesNotContain("  ", mSystemVariables.ErrorDialog.txtErrorResolve.Text)
     End Sub
 
 End Class
