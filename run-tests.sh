@@ -26,6 +26,8 @@ done
 
 PKGS=$(dotnet nuget locals global-packages -l | sed "s/^global-packages: //")
 RUNNER="$PKGS/xunit.runner.console/2.9.3/tools/net48/xunit.console.exe"
+# Mono keeps the file dialogs' last folder in $HOME/.mono; a folder that is gone makes them hang, so the tests get a fresh home.
+export HOME=$(mktemp -d)
 OUT=$(mktemp)
 mono "$RUNNER" bin/tests/Tests.dll -noshadow "$@" 2>&1 | grep --line-buffered -v "^ALSA lib" | tee "$OUT"
 line=$(grep -E "=== TEST EXECUTION SUMMARY ===" -A 5 "$OUT" | grep -E "Total: " | tail -1)
