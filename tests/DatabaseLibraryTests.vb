@@ -21,8 +21,17 @@ Public Class DatabaseLibraryTests
         Return cn
     End Function
 
-    Private Shared Function Scalar(ByVal cn As SqlConnection, ByVal sql As String) As Object
-        Return New SqlCommand(sql, cn).ExecuteScalar()
+    ''' <summary>A command whose values are given in turn as @p0, @p1, ...</summary>
+    Private Shared Function Command(ByVal cn As SqlConnection, ByVal sql As String, ByVal values As Object()) As SqlCommand
+        Dim cmd As New SqlCommand(sql, cn)
+        For i As Integer = 0 To values.Length - 1
+            cmd.Parameters.AddWithValue("@p" & i, values(i))
+        Next
+        Return cmd
+    End Function
+
+    Private Shared Function Scalar(ByVal cn As SqlConnection, ByVal sql As String, ByVal ParamArray values As Object()) As Object
+        Return Command(cn, sql, values).ExecuteScalar()
     End Function
 
     ''' <summary>A new company of the edition; the connection is left in its database.</summary>
@@ -32,12 +41,12 @@ Public Class DatabaseLibraryTests
         Return cn
     End Function
 
-    Private Shared Sub Exec(ByVal cn As SqlConnection, ByVal sql As String)
-        Call New SqlCommand(sql, cn).ExecuteNonQuery()
+    Friend Shared Sub Exec(ByVal cn As SqlConnection, ByVal sql As String, ByVal ParamArray values As Object())
+        Command(cn, sql, values).ExecuteNonQuery()
     End Sub
 
     Private Shared Function HasColumn(ByVal cn As SqlConnection, ByVal table As String, ByVal column As String) As Boolean
-        Return CInt(Scalar(cn, "SELECT COUNT(*) FROM syscolumns WHERE id = object_id('" & table & "') AND name = '" & column & "'")) > 0
+        Return CInt(Scalar(cn, "SELECT COUNT(*) FROM syscolumns WHERE id = object_id(@p0) AND name = @p1", table, column)) > 0
     End Function
 
     Private Shared Sub AssertVersion(ByVal cn As SqlConnection, ByVal version As Integer)
@@ -50,15 +59,15 @@ Public Class DatabaseLibraryTests
     Public Sub NewDBMakesEachEditionsCompanyWithItsVersionRow()
         Using cn As SqlConnection = NewCompany(App.Individual2012, "Ind")
             Assert.Equal("paldbInd" & Run, cn.Database)
-            Assert.Equal(clDBOpts.IndividualDBNumber, CInt(Scalar(cn, "SELECT intDBVersion FROM tblVersion WHERE intVersion = 58 AND intYear = 2012")))
+            Assert.Equal(clDBOpts.IndividualDBNumber, CInt(Scalar(cn, "SELECT intDBVersion FROM tblVersion WHERE intVersion = @p0 AND intYear = @p1", 58, 2012)))
             Assert.Equal(11, CInt(Scalar(cn, "SELECT COUNT(*) FROM tblDepSlipDenom")))
         End Using
         Using cn As SqlConnection = NewCompany(App.Business2012, "Bus")
-            Assert.Equal(clDBOpts.BusinessDBNumber, CInt(Scalar(cn, "SELECT intDBVersion FROM tblVersion WHERE intVersion = 58")))
+            Assert.Equal(clDBOpts.BusinessDBNumber, CInt(Scalar(cn, "SELECT intDBVersion FROM tblVersion WHERE intVersion = @p0", 58)))
         End Using
         Using cn As SqlConnection = NewCompany(App.Enterprise2012, "Ent")
-            Assert.Equal(clDBOpts.DatabaseVersionRST, CInt(Scalar(cn, "SELECT intRSTVersion FROM tblVersion WHERE intVersion = 1043 AND intDBVersion = 3")))
-            Assert.Equal(1, CInt(Scalar(cn, "SELECT COUNT(*) FROM tblCurrency WHERE strCurrencyCode = 'ZAR'")))
+            Assert.Equal(clDBOpts.DatabaseVersionRST, CInt(Scalar(cn, "SELECT intRSTVersion FROM tblVersion WHERE intVersion = @p0 AND intDBVersion = @p1", 1043, 3)))
+            Assert.Equal(1, CInt(Scalar(cn, "SELECT COUNT(*) FROM tblCurrency WHERE strCurrencyCode = @p0", "ZAR")))
         End Using
         Using cn As SqlConnection = NewCompany(App.RemoteSalesTerminal2012, "Rst")
             Assert.Equal("palrsRst" & Run, cn.Database)
@@ -159,7 +168,7 @@ Public Class DatabaseLibraryTests
                                        "tblTax ADD bitProcessed bit NOT NULL DEFAULT 0", "tblUsers ADD blnPOSItem bit NOT NULL DEFAULT 0"}
                 Exec(cn, "ALTER TABLE " & col)
             Next
-            Exec(cn, "UPDATE tblVersion SET intVersion = 16, intDBVersion = 0")
+            Exec(cn, "UPDATE tblVersion SET intVersion = @p0, intDBVersion = @p1", 16, 0)
             Call New clDBOpts(cn, App.Business2012).UpgradeDB(clDBOpts.DatabaseVersion)
             AssertVersion(cn, 58)
             Assert.Equal(clDBOpts.BusinessDBNumber, CInt(Scalar(cn, "SELECT intDBVersion FROM tblVersion")))
@@ -177,7 +186,7 @@ Public Class DatabaseLibraryTests
             db.UpgradeDBforEnterpriseCross()
             db.UpgradeDBEnterpriseCross1Tables()
             db.UpgradeDBEnterpriseCross2Relationships()
-            Assert.Equal(clDBOpts.EnterpriseDBNumber, CInt(Scalar(cn, "SELECT intDBVersion FROM tblVersion WHERE intVersion = 1043 AND intYear = 2012")))
+            Assert.Equal(clDBOpts.EnterpriseDBNumber, CInt(Scalar(cn, "SELECT intDBVersion FROM tblVersion WHERE intVersion = @p0 AND intYear = @p1", 1043, 2012)))
             Assert.Equal(2, CInt(Scalar(cn, "SELECT COUNT(*) FROM tblTerms")))
             Assert.True(CInt(Scalar(cn, "SELECT COUNT(*) FROM tblCurrency")) > 1)
         End Using
@@ -297,7 +306,7 @@ Public Class DatabaseLibraryTests
             Assert.Throws(Of ArgumentException)(Sub() db.InsertGLTemplate())
             Assert.Throws(Of ArgumentException)(Sub() db.InsertExtendedGLTemplate(""))
             db.InsertExtendedGLTemplate("USD")
-            Assert.Equal(0, CInt(Scalar(cn, "SELECT COUNT(*) FROM tblAccounts WHERE strCurrency <> 'USD'")))
+            Assert.Equal(0, CInt(Scalar(cn, "SELECT COUNT(*) FROM tblAccounts WHERE strCurrency <> @p0", "USD")))
             Assert.True(CInt(Scalar(cn, "SELECT COUNT(*) FROM tblAccounts")) > 0)
         End Using
     End Sub
@@ -306,12 +315,12 @@ Public Class DatabaseLibraryTests
     Public Sub UpgradeDBRefusesVersions2To16AndOpenPOSDrawers()
         Using cn As SqlConnection = NewCompany(App.Business2012, "Old")
             Dim db As New clDBOpts(cn, App.Business2012)
-            Exec(cn, "UPDATE tblVersion SET intVersion = 15")
+            Exec(cn, "UPDATE tblVersion SET intVersion = @p0", 15)
             Assert.Throws(Of Exception)(Sub() db.UpgradeDB(clDBOpts.DatabaseVersion))
-            Exec(cn, "UPDATE tblVersion SET intVersion = 1")
+            Exec(cn, "UPDATE tblVersion SET intVersion = @p0", 1)
             Assert.Throws(Of Exception)(Sub() db.UpgradeDB(clDBOpts.DatabaseVersion))
-            Exec(cn, "UPDATE tblVersion SET intVersion = 42")
-            Exec(cn, "INSERT INTO tblPOSDrs (strDrawerName, intStatus) VALUES (N'Till', 1)")
+            Exec(cn, "UPDATE tblVersion SET intVersion = @p0", 42)
+            Exec(cn, "INSERT INTO tblPOSDrs (strDrawerName, intStatus) VALUES (@p0, @p1)", "Till", 1)
             Assert.Throws(Of ArgumentException)(Sub() db.UpgradeDB(clDBOpts.DatabaseVersion))
             AssertVersion(cn, 42)
             Assert.Throws(Of ArgumentException)(Sub() Call New clDBOpts(cn, App.Server2012).UpgradeDB(clDBOpts.DatabaseVersion))

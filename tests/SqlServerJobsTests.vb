@@ -146,25 +146,16 @@ Public Class SmsDatabaseImportTests
     ' The databases the tests share, made by the first test that needs each.
     Private Shared _contactsMade, _keysMade As Boolean
 
-    ''' <summary>Runs a command whose values are given in turn as @p0, @p1, ...</summary>
-    Private Shared Sub Exec(ByVal cn As SqlConnection, ByVal sql As String, ByVal ParamArray values As Object())
-        Dim cmd As New SqlCommand(sql, cn)
-        For i As Integer = 0 To values.Length - 1
-            cmd.Parameters.AddWithValue("@p" & i, values(i))
-        Next
-        cmd.ExecuteNonQuery()
-    End Sub
-
     Public Sub New()
         If Not _contactsMade Then
             Using cn As New SqlConnection(Server & "master")
                 cn.Open()
-                Exec(cn, "CREATE DATABASE [" & Contacts & "]")
+                DatabaseLibraryTests.Exec(cn, "CREATE DATABASE [" & Contacts & "]")
                 cn.ChangeDatabase(Contacts)
-                Exec(cn, "CREATE TABLE tblContacts (ID int NOT NULL PRIMARY KEY, Name nvarchar(50) NULL, Company nvarchar(50) NULL, Cell nvarchar(20) NULL, Town nvarchar(30) NULL, Age int NULL)")
+                DatabaseLibraryTests.Exec(cn, "CREATE TABLE tblContacts (ID int NOT NULL PRIMARY KEY, Name nvarchar(50) NULL, Company nvarchar(50) NULL, Cell nvarchar(20) NULL, Town nvarchar(30) NULL, Age int NULL)")
                 For Each row As Object() In {New Object() {1, "Dee", "Delta", "0841112222", "Paarl", 20}, New Object() {2, "Ann", "Acme", "+27 82 123 4567", "Cape Town", 30},
                                              New Object() {3, "Cy", "Corp", "12345", "Cape Town", 50}, New Object() {4, "Bob", "Beta", "083 555 1234", "Durban", 40}}
-                    Exec(cn, "INSERT INTO tblContacts VALUES (@p0, @p1, @p2, @p3, @p4, @p5)", row)
+                    DatabaseLibraryTests.Exec(cn, "INSERT INTO tblContacts VALUES (@p0, @p1, @p2, @p3, @p4, @p5)", row)
                 Next
             End Using
             _contactsMade = True
@@ -344,12 +335,12 @@ Public Class SmsDatabaseImportTests
         If Not _keysMade Then
             Using cn As New SqlConnection(Server & "master")
                 cn.Open()
-                Exec(cn, "CREATE DATABASE [" & db & "]")
+                DatabaseLibraryTests.Exec(cn, "CREATE DATABASE [" & db & "]")
                 cn.ChangeDatabase(db)
-                Exec(cn, "CREATE TABLE tblKeys (intID int NOT NULL PRIMARY KEY, strCode nvarchar(10) NOT NULL) " &
+                DatabaseLibraryTests.Exec(cn, "CREATE TABLE tblKeys (intID int NOT NULL PRIMARY KEY, strCode nvarchar(10) NOT NULL) " &
                          "CREATE TABLE tblLines (intKey int NOT NULL, CONSTRAINT [FK_tblLines_tblKeys] FOREIGN KEY (intKey) REFERENCES tblKeys (intID))")
-                Exec(cn, "INSERT INTO tblKeys VALUES (@p0, @p1)", 1, "a")
-                Exec(cn, "INSERT INTO tblLines VALUES (@p0)", 1)
+                DatabaseLibraryTests.Exec(cn, "INSERT INTO tblKeys VALUES (@p0, @p1)", 1, "a")
+                DatabaseLibraryTests.Exec(cn, "INSERT INTO tblLines VALUES (@p0)", 1)
             End Using
             ' A unique index (for 2601) is made in the database's SQLite file: the project's SQL makes none.
             Using lite As New SqliteConnection("Data Source=" & Path.Combine(Environment.GetEnvironmentVariable("OBBEREN_SQL_DATA"), db & ".mdf"))
