@@ -259,6 +259,7 @@ Public Class SmsDatabaseImportTests
                         Dim dlg As frmSMSMessagesDB = CType(f, frmSMSMessagesDB)
                         SelectContacts(dlg)
                         GetData(dlg, "Town", 1, "Durban", "Cell")
+                        dlg.chkSelectAll.Checked = True
                         dlg.Cancel_Button.PerformClick()
                     End Sub)
         WithDialogs(Sub() _sms.btnDatabase.PerformClick(),

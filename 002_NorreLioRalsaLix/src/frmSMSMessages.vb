@@ -285,6 +285,7 @@ retry:          Try
 
             'show form
             Dim answer As DialogResult = frmSMSMessagesDB.ShowDialog(Me)
+            If answer <> Windows.Forms.DialogResult.OK Then Exit Sub
 
             'get data from grid
             For i As Integer = 1 To frmSMSMessagesDB.flxContacts.Rows.Count - 1
