@@ -62,7 +62,9 @@ Public Class DatabaseLibraryTests
             Assert.Equal(clDBOpts.IndividualDBNumber, CInt(Scalar(cn, "SELECT intDBVersion FROM tblVersion WHERE intVersion = @p0 AND intYear = @p1", 58, 2012)))
             Assert.Equal(11, CInt(Scalar(cn, "SELECT COUNT(*) FROM tblDepSlipDenom")))
         End Using
-        Using cn As SqlConnection = NewCompany(App.Business2012, "Bus")
+        ' A bracket in the company name stays part of the database's name.
+        Using cn As SqlConnection = NewCompany(App.Business2012, "[Pty] Bus")
+            Assert.Equal("paldb[Pty] Bus" & Run, cn.Database)
             Assert.Equal(clDBOpts.BusinessDBNumber, CInt(Scalar(cn, "SELECT intDBVersion FROM tblVersion WHERE intVersion = @p0", 58)))
         End Using
         Using cn As SqlConnection = NewCompany(App.Enterprise2012, "Ent")

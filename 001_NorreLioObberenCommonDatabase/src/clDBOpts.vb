@@ -38,8 +38,8 @@ Public Class clDBOpts
     Public ProductSoftVersion As String = My.Application.Info.Version.Major.ToString & "." & My.Application.Info.Version.Minor.ToString
     Public Const DatabasePrefixRST As String = "palrs"
     Public Const DatabasePrefix As String = "paldb"
-    Public Const DefaultUserName As String = "sa"
-    Public Const DefaultPassword As String = "<DefaultPassword>"
+    Public Shared ReadOnly DefaultUserName As String = My.MySettings.Default.DefaultUserName
+    Public Shared ReadOnly DefaultPassword As String = My.MySettings.Default.DefaultPassword
     Public Const IndividualDBNumber = 0
     Public Const BusinessDBNumber = 1
     Public Const ExpressDBNumber = 2
@@ -124,9 +124,9 @@ Public Class clDBOpts
             PalNewDB = My.Resources.NewCompany.ObberenNew.ToString
         End If
         If Not CurrentObberenApplication = ObberenApplication.RemoteSalesTerminal2012 Then
-            PalNewDB = Replace(PalNewDB, "<<CompName>>", DatabasePrefix & CompanyName)
+            PalNewDB = Replace(PalNewDB, "<<CompName>>", Replace(DatabasePrefix & CompanyName, "]", "]]"))
         Else
-            PalNewDB = Replace(PalNewDB, "<<CompName>>", DatabasePrefixRST & CompanyName)
+            PalNewDB = Replace(PalNewDB, "<<CompName>>", Replace(DatabasePrefixRST & CompanyName, "]", "]]"))
         End If
         RunScript(PalNewDB)
         Dim cmdVersionToDB As SqlCommand

@@ -22,5 +22,23 @@ Namespace My
                 Return defaultInstance
             End Get
         End Property
+
+        <Global.System.Configuration.ApplicationScopedSettingAttribute(), _
+         Global.System.Diagnostics.DebuggerNonUserCodeAttribute(), _
+         Global.System.Configuration.DefaultSettingValueAttribute("sa")> _
+        Public ReadOnly Property DefaultUserName() As String
+            Get
+                Return CType(Me("DefaultUserName"), String)
+            End Get
+        End Property
+
+        <Global.System.Configuration.ApplicationScopedSettingAttribute(), _
+         Global.System.Diagnostics.DebuggerNonUserCodeAttribute(), _
+         Global.System.Configuration.DefaultSettingValueAttribute("<DefaultPassword>")> _
+        Public ReadOnly Property DefaultPassword() As String
+            Get
+                Return CType(Me("DefaultPassword"), String)
+            End Get
+        End Property
     End Class
 End Namespace
