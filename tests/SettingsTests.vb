@@ -137,6 +137,11 @@ Public Class SettingsTests
         Assert.Equal(1, oRead.Count)
         Assert.Equal("olduser", oRead("Old").UserName)
         Assert.Equal("", oRead("Old").Password)
+        ' Saved, the list goes to the 2012 file, written with the 2012 text.
+        Fresh("EntServSet12.xml")
+        oRead.SaveSettings()
+        Dim o2012 As New clServerSet(clServerSet.ObberenApplication.Enterprise2012)
+        Assert.Equal("olduser", o2012("Old").UserName)
     End Sub
 
     ' ------------------------------------------------------------------ clServerSetDBSMS

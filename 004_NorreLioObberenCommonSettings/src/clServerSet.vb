@@ -154,11 +154,13 @@ Public Class clServerSet
             ds.tblServers.AddtblServersRow(dr)
         Next
 
+        ' Values are encrypted with the 2012 text, so an Enterprise2011 list is written to the 2012
+        ' file, as clServerSetIndividual writes its 2011 settings.
         Dim oServerSet As String = ""
         Select Case AppSettingFor
             Case ObberenApplication.Business2012
                 oServerSet = BusinessServerSet
-            Case ObberenApplication.Enterprise2012
+            Case ObberenApplication.Enterprise2012, ObberenApplication.Enterprise2011
                 oServerSet = EnterpriseServerSet
         End Select
 

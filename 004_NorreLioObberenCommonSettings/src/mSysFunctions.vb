@@ -61,8 +61,10 @@ Public Module mSysFunctions
         Try
 
             ' Ranges follow the first digit: 1 is a debit asset, 2 to 4 are credit, and 5 is a
-            ' debit expense. Numbers of 60000000 and above raise ArgumentException.
-            If AccountNumber >= 10000000 And AccountNumber < 20000000 Then          ' Asset Account = Debit type account
+            ' debit expense. Numbers below 10000000 or of 60000000 and above raise ArgumentException.
+            If AccountNumber < 10000000 Then
+                Throw New ArgumentException("GL Account class type could not be found.")
+            ElseIf AccountNumber < 20000000 Then                                    ' Asset Account = Debit type account
                 Return False
             ElseIf AccountNumber < 30000000 Then                                    ' Liability = Credit
                 Return True
