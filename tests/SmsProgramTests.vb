@@ -43,9 +43,12 @@ Public Class SmsProgramTests
         AddNumber("0835551234")
         Assert.Equal({"0821234567", "0835551234"}, Recipients())
         Assert.Equal("2", _sms.lblNumberMessages.Text)
-        _sms.txtNumber.Text = "12345"
-        Dim shown = WithDialogs(Sub() _sms.cmdAdd.PerformClick(), Answer(DialogResult.OK))
-        Assert.Equal({"Number is not complete."}, shown)
+        ' Too short, and with the area digits left blank.
+        For Each number As String In {"12345", "   5551234"}
+            _sms.txtNumber.Text = number
+            Dim shown = WithDialogs(Sub() _sms.cmdAdd.PerformClick(), Answer(DialogResult.OK))
+            Assert.Equal({"Number is not complete."}, shown)
+        Next
         Assert.Equal(2, Recipients().Length)
         _sms.cmdClear.PerformClick()
         Assert.Empty(Recipients())
@@ -109,7 +112,8 @@ Public Class SmsProgramTests
 
     <Fact>
     Public Sub RecipientsAreImportedFromTickedOutlookContacts()
-        UseOutlookContacts("Ann" & vbTab & "Acme" & vbTab & "+27 82 123 4567", "Bob" & vbTab & "Beta" & vbTab & "083 555 1234",
+        ' A distribution list first, which is not a contact.
+        UseOutlookContacts("DistList" & vbTab & "Staff", "Ann" & vbTab & "Acme" & vbTab & "+27 82 123 4567", "Bob" & vbTab & "Beta" & vbTab & "083 555 1234",
                            "Cy" & vbTab & "Corp" & vbTab & "12345", "Dee" & vbTab & "Delta" & vbTab & "")
         Dim okStates As New List(Of Boolean)
         Dim pick As Action(Of Form) =

@@ -131,6 +131,20 @@ Public Class SqlServerJobsTests
         Assert.Equal(ConnectionState.Closed, noTable.State)
     End Sub
 
+    <Fact>
+    Public Sub AUserWithNoLocationGetsAnEmptyDefaultLocation()
+        Dim db As String = NewCompany("UsrLoc", Nothing)
+        Using cn As New SqlConnection(Server & db)
+            cn.Open()
+            DatabaseLibraryTests.Exec(cn, "CREATE TABLE tblUsers (strUserName nvarchar(50) NOT NULL, strLocName nvarchar(50) NULL)")
+            DatabaseLibraryTests.Exec(cn, "INSERT INTO tblUsers VALUES (@p0, @p1)", "anna", DBNull.Value)
+        End Using
+        mSystemVariables.cn.ConnectionString = Server & db
+        Dim anna As New cUser With {.UserName = "anna", .DefaultInvLocation = "Main"}
+        anna.UpdateDefaultLocation()
+        Assert.Equal("", anna.DefaultInvLocation)
+    End Sub
+
 End Class
 
 ''' <summary>
@@ -154,7 +168,8 @@ Public Class SmsDatabaseImportTests
                 cn.ChangeDatabase(Contacts)
                 DatabaseLibraryTests.Exec(cn, "CREATE TABLE tblContacts (ID int NOT NULL PRIMARY KEY, Name nvarchar(50) NULL, Company nvarchar(50) NULL, Cell nvarchar(20) NULL, Town nvarchar(30) NULL, Age int NULL)")
                 For Each row As Object() In {New Object() {1, "Dee", "Delta", "0841112222", "Paarl", 20}, New Object() {2, "Ann", "Acme", "+27 82 123 4567", "Cape Town", 30},
-                                             New Object() {3, "Cy", "Corp", "12345", "Cape Town", 50}, New Object() {4, "Bob", "Beta", "083 555 1234", "Durban", 40}}
+                                             New Object() {3, "Cy", "Corp", "12345", "Cape Town", 50}, New Object() {4, "Bob", "Beta", "083 555 1234", "Durban", 40},
+                                             New Object() {5, "Bea", DBNull.Value, "082 999 0000", "Cape Town", DBNull.Value}}
                     DatabaseLibraryTests.Exec(cn, "INSERT INTO tblContacts VALUES (@p0, @p1, @p2, @p3, @p4, @p5)", row)
                 Next
             End Using
@@ -226,9 +241,9 @@ Public Class SmsDatabaseImportTests
                         dlg.OK_Button.PerformClick()
                     End Sub)
         Assert.Equal({"Age", "Cell", "Company", "ID", "Name", "Town"}, columns)
-        Assert.Equal({"Ann|Acme|0821234567", "Cy|Corp|12345"}, rows)
-        Assert.Equal({True, False}, ticks)
-        Assert.Equal({"0821234567"}, Recipients())
+        Assert.Equal({"Ann|Acme|0821234567", "Bea||0829990000", "Cy|Corp|12345"}, rows)
+        Assert.Equal({True, True, False}, ticks)
+        Assert.Equal({"0821234567", "0829990000"}, Recipients())
     End Sub
 
     ' ---- the rules it rests on ----

@@ -152,10 +152,10 @@ Friend Class cUser
             If IsDefaultUser = False Then
                 Dim Sql As New SqlCommand("SELECT strLocName FROM tblUsers WHERE strUserName = @SQUserName", cn)
                 Sql.Parameters.AddWithValue("@SQUserName", m_UserName)
-                DefaultInvLocation = CStr(Sql.ExecuteScalar)
+                DefaultInvLocation = Convert.ToString(Sql.ExecuteScalar)
             Else
                 Dim Sql1 As New SqlCommand("SELECT ISNULL(strLocName,'') FROM tblInvLoc WHERE bitDefault = 1", cn)
-                PL_oCurrentUser.DefaultInvLocation = CStr(Sql1.ExecuteScalar)
+                DefaultInvLocation = CStr(Sql1.ExecuteScalar)
             End If
         Catch ex As Exception
             Throw ex

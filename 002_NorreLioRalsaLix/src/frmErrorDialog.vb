@@ -492,6 +492,7 @@ Public Class frmErrorDialog
     Private Sub cmdReport_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdReport.Click
         Dim UI As New frmErrorReport()
         If UI.ShowDialog(Me) <> Windows.Forms.DialogResult.OK Then
+            UI.Dispose()
             Exit Sub
         End If
 
@@ -512,6 +513,7 @@ Public Class frmErrorDialog
             ' key, so the field order stays the same.
             MasterString = MasterString & "<PRIVATEKEY>,"
         End If
+        Dim AdviceText As String = txtErrorResolve.Text
         Try
             ' DoEvents lets the new text paint before the blocking service call. It also processes
             ' any other pending messages, including user input.
@@ -536,9 +538,11 @@ Public Class frmErrorDialog
             Me.Close()
         Catch ex As Exception
             ' Any exception from the steps above ends here, including one raised while building
-            ' the payload. The dialog stays open, so the user can try again.
+            ' the payload. The dialog stays open with its advice back, so the user can try again.
+            txtErrorResolve.Text = AdviceText
             MessageBox.Show("Error sending report. Please try again later.", Application.ProductName, MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
+        UI.Dispose()
     End Sub
 
     ''' <summary>

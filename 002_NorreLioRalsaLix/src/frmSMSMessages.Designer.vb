@@ -210,7 +210,7 @@
         'txtNumber
         '
         Me.txtNumber.Location = New System.Drawing.Point(68, 130)
-        Me.txtNumber.Mask = "(999) 000-0000"
+        Me.txtNumber.Mask = "(000) 000-0000"
         Me.txtNumber.Name = "txtNumber"
         Me.txtNumber.ResetOnPrompt = False
         Me.txtNumber.ResetOnSpace = False

@@ -23,9 +23,8 @@ Public Class frmSMSMessages
         'check cell string is completed
         If txtNumber.MaskCompleted Then
             ' With ExcludePromptAndLiterals the text is digits only, so "(082) 123-4567" is added
-            ' as "0821234567", the same form the imports produce. The three area digits are
-            ' optional in the mask, so a number with them left blank passes MaskCompleted with
-            ' only 7 digits.
+            ' as "0821234567", the same form the imports produce. Every digit of the mask is
+            ' required, so only a whole 10-digit number passes MaskCompleted.
             lstRecipients.Items.Add(txtNumber.Text)
             CalcNumberOfMessages()
             txtNumber.Text = ""
@@ -147,8 +146,12 @@ Public Class frmSMSMessages
             oTasksFolder = oNameSpace.GetDefaultFolder(Outlook.OlDefaultFolders.olFolderContacts)
             oTasksItems = oTasksFolder.Items
 
-            'loop through all items
-            oContacts = CType(oTasksItems.GetFirst, Outlook.ContactItem)
+            'loop through all items, from the first that is a ContactItem
+            Dim oItem As Object = oTasksItems.GetFirst
+            While oItem IsNot Nothing AndAlso Not TypeOf oItem Is Outlook.ContactItem
+                oItem = oTasksItems.GetNext
+            End While
+            oContacts = CType(oItem, Outlook.ContactItem)
             While oContacts IsNot Nothing
 
                 'check mobile number present, no landline
@@ -190,7 +193,10 @@ retry:          Try
             oContacts = Nothing
 
             'show what contacts found
-            If frmSMSOutlook.ShowDialog(Me) <> Windows.Forms.DialogResult.OK Then Exit Sub
+            If frmSMSOutlook.ShowDialog(Me) <> Windows.Forms.DialogResult.OK Then
+                frmSMSOutlook.Dispose()
+                Exit Sub
+            End If
 
             'add the checked contacts into the grid
             For i As Integer = 1 To frmSMSOutlook.flxContacts.Rows.Count - 1
@@ -214,6 +220,7 @@ retry:          Try
 
             'recalc number of credits
             CalcNumberOfMessages()
+            frmSMSOutlook.Dispose()
 
         Catch ex As Exception
             MessageBox.Show("Error connecting to Outlook. You must have Outlook installed on your computer to use this function. Error: " & ex.Message, Application.ProductName, MessageBoxButtons.OK, MessageBoxIcon.Error)
@@ -269,10 +276,11 @@ retry:          Try
 
             'recalc number of credits
             CalcNumberOfMessages()
-            frmSMSExcel.Dispose()
 
         Catch ex As Exception
             MessageBox.Show("Error during import. Please check your import to make sure all blank rows have been removed, and the column you are importing contains correct cell numbers.", Application.ProductName, MessageBoxButtons.OK, MessageBoxIcon.Error)
+        Finally
+            frmSMSExcel.Dispose()
         End Try
 
     End Sub
@@ -285,7 +293,10 @@ retry:          Try
 
             'show form
             Dim answer As DialogResult = frmSMSMessagesDB.ShowDialog(Me)
-            If answer <> Windows.Forms.DialogResult.OK Then Exit Sub
+            If answer <> Windows.Forms.DialogResult.OK Then
+                frmSMSMessagesDB.Dispose()
+                Exit Sub
+            End If
 
             'get data from grid
             For i As Integer = 1 To frmSMSMessagesDB.flxContacts.Rows.Count - 1

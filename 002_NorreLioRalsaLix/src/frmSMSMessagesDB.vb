@@ -203,9 +203,9 @@ Public Class frmSMSMessagesDB
                 Using rdr As SqlDataReader = sqlCommand.ExecuteReader
                     While rdr.Read
                         Dim tempRow As Row = flxContacts.Rows.Add()
-                        tempRow(1) = CStr(rdr(0))
-                        tempRow(2) = CStr(rdr(1))
-                        Dim tempPhone As String = mSysFunctions.StripCharsFromNumber(Trim(CStr(rdr(2))))
+                        tempRow(1) = If(rdr.IsDBNull(0), "", CStr(rdr(0)))
+                        tempRow(2) = If(rdr.IsDBNull(1), "", CStr(rdr(1)))
+                        Dim tempPhone As String = mSysFunctions.StripCharsFromNumber(Trim(If(rdr.IsDBNull(2), "", CStr(rdr(2)))))
                         ' A number starting with "27" gets its first two digits replaced by a
                         ' leading zero, e.g. "27821234567" becomes "0821234567". The result is the
                         ' 10-character form the grid check accepts.
@@ -387,10 +387,11 @@ Public Class frmSMSMessagesDB
     End Sub
 
     ''' <summary>
-    ''' OK is enabled only while at least one data row is ticked. With no data rows the loop does
-    ''' not run, and the button keeps its current state.
+    ''' OK is enabled only while at least one data row is ticked, so with no data rows it is
+    ''' disabled.
     ''' </summary>
     Private Sub GoodToGo()
+        OK_Button.Enabled = False
         For r As Integer = 1 To flxContacts.Rows.Count - 1
             If CBool(flxContacts(r, 0)) Then
                 OK_Button.Enabled = True

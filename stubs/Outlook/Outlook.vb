@@ -2,7 +2,9 @@
 ' program's Outlook import uses. There is no Outlook here: the contacts folder is read from a text
 ' file named by the environment variable OUTLOOK_CONTACTS_FILE, UTF-8, one contact a line:
 '   FullName<TAB>CompanyName<TAB>MobileTelephoneNumber
-' Blank lines and lines starting with # are skipped; missing fields are empty. Without that file,
+' Blank lines and lines starting with # are skipped; missing fields are empty. A line
+'   DistList<TAB>Name
+' is a distribution list, an item of the folder that is not a ContactItem. Without that file,
 ' creating the Application fails as it does on a machine without Outlook.
 Imports System.Runtime.InteropServices
 
@@ -63,6 +65,10 @@ Public Class MAPIFolder
             For Each line As String In File.ReadAllLines(_file, System.Text.Encoding.UTF8)
                 If line.Trim().Length = 0 OrElse line.TrimStart().StartsWith("#") Then Continue For
                 Dim fields() As String = line.Split(ControlChars.Tab)
+                If fields(0) = "DistList" Then
+                    list.Add(New DistListItem)
+                    Continue For
+                End If
                 Dim contact As New ContactItem
                 contact.FullName = Field(fields, 0)
                 contact.CompanyName = Field(fields, 1)
@@ -106,6 +112,10 @@ Public Class Items
         Return Nothing
     End Function
 
+End Class
+
+''' <summary>A distribution list of the contacts folder.</summary>
+Public Class DistListItem
 End Class
 
 ''' <summary>A contact; a change to a property stays in this item (nothing is saved back).</summary>
