@@ -153,31 +153,31 @@ Public Class clDBOpts
 
     Public Sub CopyDB(NewCompanyName As String)
         Dim SQLDataDirectory As String
-        Dim cmdGetDefault As SqlCommand
-        Dim cmdCopy1, cmdCopy2 As SqlCommand
+        Dim cmdFileList As SqlCommand
+        Dim cmdBackup, cmdRestore As SqlCommand
         Dim DataFileName, LogFileName, CopyScript, CopyFileName As String
 
         SQLDataDirectory = GetSQLDataDirectory()
 
-        cmdCopy1 = New SqlCommand
-        cmdCopy1.Connection = cn
+        cmdBackup = New SqlCommand
+        cmdBackup.Connection = cn
         Const PartOne As String = "BACKUP DATABASE @SQDatabase"
         Const PartTwo As String = " TO DISK = @SQFileName"
         Const PartThree As String = " WITH DESCRIPTION = 'Obberen', PASSWORD = '<BackupPassword>', INIT, SKIP"
-        cmdCopy1.CommandText = PartOne & PartTwo & PartThree
-        cmdCopy1.Parameters.AddWithValue("@SQDatabase", cn.Database)
-        cmdCopy1.Parameters.AddWithValue("@SQFileName", "C:\" & NewCompanyName & ".palbk")
-        cmdCopy1.CommandTimeout = 240
-        cmdCopy1.ExecuteNonQuery()
+        cmdBackup.CommandText = PartOne & PartTwo & PartThree
+        cmdBackup.Parameters.AddWithValue("@SQDatabase", cn.Database)
+        cmdBackup.Parameters.AddWithValue("@SQFileName", "C:\" & NewCompanyName & ".palbk")
+        cmdBackup.CommandTimeout = 240
+        cmdBackup.ExecuteNonQuery()
 
         CopyFileName = DatabasePrefix & NewCompanyName
-        cmdGetDefault = New SqlCommand("RESTORE FILELISTONLY FROM DISK = @SQFileName WITH PASSWORD = '<BackupPassword>'", cn)
-        cmdGetDefault.Parameters.AddWithValue("@SQFileName", "C:\" & NewCompanyName & ".palbk")
+        cmdFileList = New SqlCommand("RESTORE FILELISTONLY FROM DISK = @SQFileName WITH PASSWORD = '<BackupPassword>'", cn)
+        cmdFileList.Parameters.AddWithValue("@SQFileName", "C:\" & NewCompanyName & ".palbk")
 
         DataFileName = ""
         LogFileName = ""
 
-        Using FileReader As SqlDataReader = cmdGetDefault.ExecuteReader
+        Using FileReader As SqlDataReader = cmdFileList.ExecuteReader
             While FileReader.Read
                 If StrComp(Trim(FileReader(2)), "D") = 0 Then
                     DataFileName = Trim(FileReader(0))
@@ -188,18 +188,18 @@ Public Class clDBOpts
             FileReader.Close()
         End Using
 
-        cmdCopy2 = New SqlCommand
-        cmdCopy2.Connection = cn
+        cmdRestore = New SqlCommand
+        cmdRestore.Connection = cn
         CopyScript = "RESTORE DATABASE @SQDatabase FROM DISK = @SQFileName WITH PASSWORD = '<BackupPassword>', MOVE @SQDataName TO @SQDataFile, MOVE @SQLogName TO @SQLogFile, RECOVERY"
-        cmdCopy2.CommandText = CopyScript
-        cmdCopy2.Parameters.AddWithValue("@SQDatabase", CopyFileName)
-        cmdCopy2.Parameters.AddWithValue("@SQFileName", "C:\" & NewCompanyName & ".palbk")
-        cmdCopy2.Parameters.AddWithValue("@SQDataName", DataFileName)
-        cmdCopy2.Parameters.AddWithValue("@SQDataFile", SQLDataDirectory & "\paldb" & NewCompanyName & ".mdf")
-        cmdCopy2.Parameters.AddWithValue("@SQLogName", LogFileName)
-        cmdCopy2.Parameters.AddWithValue("@SQLogFile", SQLDataDirectory & "\paldb" & NewCompanyName & ".ldf")
-        cmdCopy2.CommandTimeout = 240
-        cmdCopy2.ExecuteNonQuery()
+        cmdRestore.CommandText = CopyScript
+        cmdRestore.Parameters.AddWithValue("@SQDatabase", CopyFileName)
+        cmdRestore.Parameters.AddWithValue("@SQFileName", "C:\" & NewCompanyName & ".palbk")
+        cmdRestore.Parameters.AddWithValue("@SQDataName", DataFileName)
+        cmdRestore.Parameters.AddWithValue("@SQDataFile", SQLDataDirectory & "\paldb" & NewCompanyName & ".mdf")
+        cmdRestore.Parameters.AddWithValue("@SQLogName", LogFileName)
+        cmdRestore.Parameters.AddWithValue("@SQLogFile", SQLDataDirectory & "\paldb" & NewCompanyName & ".ldf")
+        cmdRestore.CommandTimeout = 240
+        cmdRestore.ExecuteNonQuery()
     End Sub
 
     Public Sub RestoreSampleDB2012()
@@ -415,11 +415,11 @@ Public Class clDBOpts
     End Sub
 
     Public Sub BackupCurrent(FileLocation As String)
-        Dim cmdRestoreScript As New SqlCommand("BACKUP DATABASE @SQDataBase TO DISK = @SQFileName WITH DESCRIPTION = 'Obberen Accounting Company Backup', INIT, SKIP", cn)
-        cmdRestoreScript.Parameters.AddWithValue("@SQDatabase", cn.Database)
-        cmdRestoreScript.Parameters.AddWithValue("@SQFileName", FileLocation)
-        cmdRestoreScript.CommandTimeout = 240
-        cmdRestoreScript.ExecuteNonQuery()
+        Dim cmdBackupScript As New SqlCommand("BACKUP DATABASE @SQDataBase TO DISK = @SQFileName WITH DESCRIPTION = 'Obberen Accounting Company Backup', INIT, SKIP", cn)
+        cmdBackupScript.Parameters.AddWithValue("@SQDatabase", cn.Database)
+        cmdBackupScript.Parameters.AddWithValue("@SQFileName", FileLocation)
+        cmdBackupScript.CommandTimeout = 240
+        cmdBackupScript.ExecuteNonQuery()
     End Sub
 
     Public Sub AttachDatabase(NewDatabaseName As String, DataFile As String)
@@ -430,12 +430,12 @@ Public Class clDBOpts
     End Sub
 
     Public Sub DetachDatabase(DatabaseName As String)
-        Dim cmdAttachFile As New SqlCommand("sp_detach_db", cn)
-        cmdAttachFile.CommandType = CommandType.StoredProcedure
-        cmdAttachFile.Parameters.AddWithValue("@dbname", DatabaseName)
-        cmdAttachFile.Parameters.AddWithValue("@skipchecks", "False")
-        cmdAttachFile.CommandTimeout = 240
-        cmdAttachFile.ExecuteNonQuery()
+        Dim cmdDetachFile As New SqlCommand("sp_detach_db", cn)
+        cmdDetachFile.CommandType = CommandType.StoredProcedure
+        cmdDetachFile.Parameters.AddWithValue("@dbname", DatabaseName)
+        cmdDetachFile.Parameters.AddWithValue("@skipchecks", "False")
+        cmdDetachFile.CommandTimeout = 240
+        cmdDetachFile.ExecuteNonQuery()
     End Sub
 
     Public Function IsObberenCompanyDatabase(DatabaseName As String) As Boolean
