@@ -519,7 +519,7 @@ Public Class clDBOpts
                     UpgradeDBVersionDropDefaultColumn("tblForms", "strSTQ")
                 Case 19
                     UpgradeScript = My.Resources.Upgrade2008.Database19
-                Case DatabaseVersionSMS
+                Case 20
                     UpgradeScript = My.Resources.Upgrade2008.Database20
                 Case 21
                     UpgradeScript = My.Resources.Upgrade2008.Database21
