@@ -117,11 +117,11 @@ Public Class clDBOpts
         End If
         Dim PalNewDB As String
         If CurrentObberenApplication = ObberenApplication.Enterprise2012 Then
-            PalNewDB = My.Resources.NewCompany.ObberenNewEnt.ToString
+            PalNewDB = My.Resources.NewCompany.ObberenNewEnt
         ElseIf CurrentObberenApplication = ObberenApplication.RemoteSalesTerminal2012 Then
-            PalNewDB = My.Resources.NewCompany.ObberenNewRST.ToString
+            PalNewDB = My.Resources.NewCompany.ObberenNewRST
         Else
-            PalNewDB = My.Resources.NewCompany.ObberenNew.ToString
+            PalNewDB = My.Resources.NewCompany.ObberenNew
         End If
         If Not CurrentObberenApplication = ObberenApplication.RemoteSalesTerminal2012 Then
             PalNewDB = Replace(PalNewDB, "<<CompName>>", Replace(DatabasePrefix & CompanyName, "]", "]]"))
@@ -462,7 +462,7 @@ Public Class clDBOpts
         If CurrentObberenApplication <> ObberenApplication.Enterprise2012 Then
             Throw New ArgumentException("Upgrade to Enterprise is only allowed to be performed by Enterprise application.")
         End If
-        UpgradeDB(clDBOpts.CrossToEnterpriseDBNumber)
+        UpgradeDB(CrossToEnterpriseDBNumber)
     End Sub
 
     Public Sub UpgradeDBEnterpriseCross1Tables()
