@@ -143,11 +143,11 @@ Friend Class cUser
     Private m_POSReports As Boolean
 
     Friend Sub UpdateDefaultLocation()
-        Dim ConWasClosed As Boolean = True
+        Dim ConWasOpen As Boolean = True
         Try
             If cn.State <> ConnectionState.Open Then
                 cn.Open()
-                ConWasClosed = False
+                ConWasOpen = False
             End If
             If IsDefaultUser = False Then
                 Dim Sql As New SqlCommand("SELECT strLocName FROM tblUsers WHERE strUserName = @SQUserName", cn)
@@ -161,7 +161,7 @@ Friend Class cUser
             Throw ex
         Finally
             Try
-                If ConWasClosed = False AndAlso cn.State <> ConnectionState.Closed Then cn.Close()
+                If ConWasOpen = False AndAlso cn.State <> ConnectionState.Closed Then cn.Close()
             Catch
             End Try
         End Try
