@@ -137,40 +137,40 @@ Public Class frmSMSMessages
             ' shows the "Error connecting to Outlook" message.
             Dim oApp As New Outlook.Application
             Dim oNameSpace As Outlook.NameSpace
-            Dim oTasksFolder As Outlook.MAPIFolder
-            Dim oTasksItems As Outlook.Items
-            Dim oContacts As Outlook.ContactItem
+            Dim oContactsFolder As Outlook.MAPIFolder
+            Dim oContactItems As Outlook.Items
+            Dim oContact As Outlook.ContactItem
 
             'get contacts
             oNameSpace = oApp.GetNamespace("MAPI")
-            oTasksFolder = oNameSpace.GetDefaultFolder(Outlook.OlDefaultFolders.olFolderContacts)
-            oTasksItems = oTasksFolder.Items
+            oContactsFolder = oNameSpace.GetDefaultFolder(Outlook.OlDefaultFolders.olFolderContacts)
+            oContactItems = oContactsFolder.Items
 
             'loop through all items, from the first that is a ContactItem
-            Dim oItem As Object = oTasksItems.GetFirst
+            Dim oItem As Object = oContactItems.GetFirst
             While oItem IsNot Nothing AndAlso Not TypeOf oItem Is Outlook.ContactItem
-                oItem = oTasksItems.GetNext
+                oItem = oContactItems.GetNext
             End While
-            oContacts = CType(oItem, Outlook.ContactItem)
-            While oContacts IsNot Nothing
+            oContact = CType(oItem, Outlook.ContactItem)
+            While oContact IsNot Nothing
 
                 'check mobile number present, no landline
-                If Len(oContacts.MobileTelephoneNumber) > 0 Then
+                If Len(oContact.MobileTelephoneNumber) > 0 Then
 
                     'add row
                     Dim row As Row = frmSMSOutlook.flxContacts.Rows.Add
 
                     'put data in
-                    row(1) = oContacts.FullName
-                    row(2) = oContacts.CompanyName
+                    row(1) = oContact.FullName
+                    row(2) = oContact.CompanyName
 
                     'strip mobile string
-                    oContacts.MobileTelephoneNumber = mSysFunctions.StripCharsFromNumber(Trim(oContacts.MobileTelephoneNumber))
+                    oContact.MobileTelephoneNumber = mSysFunctions.StripCharsFromNumber(Trim(oContact.MobileTelephoneNumber))
                     ' Turns a number in 27 form into a 10-digit local form, for example
                     ' "27821234567" becomes "0821234567". The result is written back to the
                     ' contact item's property before it is copied to column 3.
-                    If Mid(oContacts.MobileTelephoneNumber, 1, 2) = "27" Then oContacts.MobileTelephoneNumber = "0" & Mid(oContacts.MobileTelephoneNumber, 3, Len(oContacts.MobileTelephoneNumber))
-                    row(3) = oContacts.MobileTelephoneNumber
+                    If Mid(oContact.MobileTelephoneNumber, 1, 2) = "27" Then oContact.MobileTelephoneNumber = "0" & Mid(oContact.MobileTelephoneNumber, 3, Len(oContact.MobileTelephoneNumber))
+                    row(3) = oContact.MobileTelephoneNumber
 
                 End If
 
@@ -178,7 +178,7 @@ Public Class frmSMSMessages
 retry:          Try
                     ' The contacts folder can hold items that are not ContactItem. The cast fails
                     ' on those, and retrying calls GetNext again, which skips them.
-                    oContacts = CType(oTasksItems.GetNext, Outlook.ContactItem)
+                    oContact = CType(oContactItems.GetNext, Outlook.ContactItem)
                 Catch ex As InvalidCastException
                     GoTo retry
                 Catch ex As Exception
@@ -189,8 +189,8 @@ retry:          Try
 
             'clear vars
             oApp = Nothing
-            oTasksItems = Nothing
-            oContacts = Nothing
+            oContactItems = Nothing
+            oContact = Nothing
 
             'show what contacts found
             If frmSMSOutlook.ShowDialog(Me) <> Windows.Forms.DialogResult.OK Then
