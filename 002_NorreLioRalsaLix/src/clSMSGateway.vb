@@ -10,20 +10,19 @@ Friend Class clSMSGateway
 
         Try
 
-            Dim clSMSServerSettings As clServerSetSMS = Nothing
-            clSMSServerSettings = New clServerSetSMS
+            Dim clSMSServerSettings As New clServerSetSMS
 
             Dim weSMSWebService As SMSGATE.SendSMS = New SMSGATE.SendSMS
-            Dim intCredits As String = weSMSWebService.CheckCredits(clSMSServerSettings.UserName, _
+            Dim strCredits As String = weSMSWebService.CheckCredits(clSMSServerSettings.UserName, _
                                                                     clSMSServerSettings.Password)
             clSMSServerSettings = Nothing
 
             ' The credit count comes back as text; any non-numeric reply is treated as a login
             ' failure.
-            If Not IsNumeric(intCredits) Then
+            If Not IsNumeric(strCredits) Then
                 Throw New SMSGatewayException("Username / Password failure.")
             Else
-                Return CInt(intCredits)
+                Return CInt(strCredits)
             End If
 
         Catch ex As Exception

@@ -353,9 +353,8 @@ retry:          Try
             Next
 
             'check number of credits
-            Dim clSMS As clSMSGateway = New clSMSGateway
-            Dim strCreds As String = "0"
-            strCreds = clSMS.uCheckCredits()
+            Dim clGateway As clSMSGateway = New clSMSGateway
+            Dim strCreds As String = clGateway.uCheckCredits()
             ' Compares the recipient count shown in the status bar with the balance. A balance
             ' string that is not numeric throws and is reported by the error dialog.
             If CType(lblNumberMessages.Text, Long) > CType(strCreds, Long) Then
@@ -377,15 +376,12 @@ retry:          Try
             mySMSClient.Timeout = 1000000
 
             'get webserver settings
-            Dim clServerSetSMS As clServerSetSMS = Nothing
-            clServerSetSMS = New clServerSetSMS
+            Dim ServerSettings As New clServerSetSMS
 
             'send message
-            retCode = 0
+            retCode = mySMSClient.BulkSMS(ServerSettings.UserName, ServerSettings.Password, dsSMSBulk)
 
-            retCode = mySMSClient.BulkSMS(clServerSetSMS.UserName, clServerSetSMS.Password, dsSMSBulk)
-
-            clServerSetSMS = Nothing
+            ServerSettings = Nothing
 
             ' A return of 0 means all messages were sent. A positive value is the count of failed
             ' messages, and a negative value means the service itself failed.

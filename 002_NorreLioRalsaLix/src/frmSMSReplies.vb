@@ -15,7 +15,6 @@ Public Class frmSMSReplies
             Dim clSMSReplies As New clSMSReplies
             Dim ServerSettings As Obberen.Common.Settings.clServerSetSMS
             Dim SMS As New SMSGATE.SendSMS
-            ServerSettings = Nothing
             ServerSettings = New Obberen.Common.Settings.clServerSetSMS
             ' New Replies passes the stored LastReplyID to the gateway; All Replies passes 0.
             DsReplies = SMS.RepliesDataset(ServerSettings.UserName, _
