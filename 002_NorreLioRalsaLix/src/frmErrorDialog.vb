@@ -339,34 +339,34 @@ Public Class frmErrorDialog
             ' The assignment cannot fail, since the TypeOf test has just passed. Number holds the
             ' number of the first entry in the exception's Errors collection. Any further errors
             ' in the same exception are not looked at.
-            Dim vbError As System.Data.SqlClient.SqlException = ErrorObject
+            Dim sqlError As System.Data.SqlClient.SqlException = ErrorObject
             ' SqlClient uses -2 for a timeout detected by the client, not for an error number sent
             ' by the server.
-            If vbError.Number = -2 Then
+            If sqlError.Number = -2 Then
                 ErrorDialog()
                 Me.lblErrorTitle.Text = "Server Timeout"
                 Me.lblErrorMessage.Text = "The server is Offline, Busy, or not Responding."
                 Me.txtErrorResolve.Text = "The server has not responded in a timely fashion. Please try your request / transaction again. If you are working on a VPN connection, your internet connection may be slow and causing the problem. If you continue to receive this error, please speak to your Obberen dealer to assist you."
                 Me.cmdReport.Visible = False
-            ElseIf vbError.Number = 233 Or vbError.Number = 2 Or vbError.Number = 40 Then
+            ElseIf sqlError.Number = 233 Or sqlError.Number = 2 Or sqlError.Number = 40 Then
                 ErrorDialog()
                 Me.lblErrorTitle.Text = "Connection to Server Lost"
                 Me.lblErrorMessage.Text = "The server is Offline or not Responding."
                 Me.txtErrorResolve.Text = "This error usually occurs when the server cannot be found. If you were in the middle of an important transaction, leave the window open on the screen and wait for the server to come back up again. Once the server has been restored, you may process your transaction again. Note, depending on the situation, you may receive this error one more time. If you know that the server has been restored, simply try the transaction again. This will allow the system to automatically reconnect to the server and process your transaction."
                 Me.cmdReport.Visible = False
-            ElseIf vbError.Number = 53 Then
+            ElseIf sqlError.Number = 53 Then
                 ErrorDialog()
                 Me.lblErrorTitle.Text = "Connection to Server Could Not be Established"
                 Me.lblErrorMessage.Text = "The server is Offline or not Responding."
                 Me.txtErrorResolve.Text = "Please check your connections and try again."
                 Me.cmdReport.Visible = False
-            ElseIf vbError.Number = 208 Then
+            ElseIf sqlError.Number = 208 Then
                 ErrorDialog()
                 Me.lblErrorTitle.Text = "Invalid Object Name"
                 Me.lblErrorMessage.Text = "Database may be corrupted or is in an invalid state."
                 Me.txtErrorResolve.Text = "This error can occur when Obberen cannot find objects or tables in your company database. The database may have been upgraded or may not have been created correctly. Please try to exit Obberen completely and then go back in again. If you continue to receive this error you may have to restore your Obberen company from backup to resolve it."
                 Me.cmdReport.Visible = False
-            ElseIf vbError.Number = 547 Then
+            ElseIf sqlError.Number = 547 Then
                 WarningDialog()
                 Me.lblErrorTitle.Text = "Invalid Delete Operation has Occurred"
                 Me.lblErrorMessage.Text = "Other Items Depend on This Item"
@@ -374,7 +374,7 @@ Public Class frmErrorDialog
                 ' branch runs, so the advice follows whatever name is set there.
                 Me.txtErrorResolve.Text = "This error can occur when you are trying to delete an item that depends on other items, or if this item has history or value entries associated with it. As an example, you cannot delete accounts that are linked to account sets. You must first remove the account from the account set first. As another example, you cannot delete a " & mSystemVariables.PL_NameCustomer & " that has invoices or sales history attached to them. You must first clear all sales history to remove that " & mSystemVariables.PL_NameCustomer & ". Please check all associated information that would be linked to this item and try again. If you continue to receive this error and cannot resolve it, please contact your nearest Obberen dealer to help you."
                 Me.cmdReport.Visible = False
-            ElseIf vbError.Number = 2601 Then
+            ElseIf sqlError.Number = 2601 Then
                 ' 2601 and 2627 get separate titles but the same advice text. Both are shown as
                 ' warnings with reporting off.
                 WarningDialog()
@@ -382,43 +382,43 @@ Public Class frmErrorDialog
                 Me.lblErrorMessage.Text = "Added Item / Invoice Number already exists in the list"
                 Me.txtErrorResolve.Text = "This error can occur when you try to add an item that already exists. Please check your item carefully and make the necessary changes to make this item unique. Alternatively, try to search for this item and correct the existing one versus trying to add it again."
                 Me.cmdReport.Visible = False
-            ElseIf vbError.Number = 2627 Then
+            ElseIf sqlError.Number = 2627 Then
                 WarningDialog()
                 Me.lblErrorTitle.Text = "Item Already Exists"
                 Me.lblErrorMessage.Text = "Added item already exists in the list"
                 Me.txtErrorResolve.Text = "This error can occur when you try to add an item that already exists. Please check your item carefully and make the necessary changes to make this item unique. Alternatively, try to search for this item and correct the existing one versus trying to add it again."
                 Me.cmdReport.Visible = False
-            ElseIf vbError.Number = 3101 Then
+            ElseIf sqlError.Number = 3101 Then
                 ErrorDialog()
                 Me.lblErrorTitle.Text = "Company in Use"
                 Me.lblErrorMessage.Text = "The company database you are trying to restore is in use."
                 Me.txtErrorResolve.Text = "This error usually occurs when you try to restore a Obberen company database and there are currently users in that company. You can only restore a company when all uses are out of the system. Please close all copies of Obberen Accounting then go back into 1 copy and try again."
                 Me.cmdReport.Visible = False
-            ElseIf vbError.Number = 3201 Then
+            ElseIf sqlError.Number = 3201 Then
                 ErrorDialog()
                 Me.lblErrorTitle.Text = "Cannot Access Backup / Restore Device"
                 Me.lblErrorMessage.Text = "The backup or restore file you have chosen can’t be found / accessed"
                 Me.txtErrorResolve.Text = "This error usually occurs because you are trying to save or read a file in your private locations (Documents / Desktop). By default, Microsoft SQL is installed with limited permissions to access your computer. If you wish to save or read in these locations do the following: (1) Right click My Computer and choose manage. (2) Click on Services. (3) Double Click SQL Server (MSSQLSERVER). (4) Click the logon tab. Tick the box next to Local System Account. (5) Click the general tab and press the stop button and then the start button. Press OK at the bottom of the screen. Please note, changing security this way does allow for a minor security risk if you computer was to become infected with a virus. The threat is very minor however, but should be considered. Please contact your Obberen dealer for assistance should you have any questions."
                 Me.cmdReport.Visible = False
-            ElseIf vbError.Number = 3702 Then
+            ElseIf sqlError.Number = 3702 Then
                 ErrorDialog()
                 Me.lblErrorTitle.Text = "Company In Use"
                 Me.lblErrorMessage.Text = "Can't Perform Operations on Company when Users are still in it"
                 Me.txtErrorResolve.Text = "This error can occur when trying to delete a company or perform other maintenance on a company when other users are still in the company. Please have all users logout of the company and try again."
                 Me.cmdReport.Visible = False
-            ElseIf vbError.Number = 4060 Then
+            ElseIf sqlError.Number = 4060 Then
                 ErrorDialog()
                 Me.lblErrorTitle.Text = "Company Not Ready"
                 Me.lblErrorMessage.Text = "The company database was not found or is in exclusive user mode."
                 Me.txtErrorResolve.Text = "This error is primarily the result of the company being in exclusive user mode. Once a company has been set exclusive, only 1 user is permitted to be in it at any given time. If this is the case, please check with the user that has set it as exclusive and get them to release it for you.  Otherwise, the company database may not have been found on the server. If this is the case, please have your system administrator investigate the problem or contact your nearest Obberen dealer for assistance."
                 Me.cmdReport.Visible = False
-            ElseIf vbError.Number = 8003 Then
+            ElseIf sqlError.Number = 8003 Then
                 WarningDialog()
                 Me.lblErrorTitle.Text = "Maximum Number of Parameters Reached"
                 Me.lblErrorMessage.Text = "Too many parameters passed for consideration."
                 Me.txtErrorResolve.Text = "This error results from too many options being selected in your reports. The maximum number of items to manually select for reporting is 2100. Please narrow your search or select a group item to report on. If you are unsure, please contact your Obberen dealer to help you."
                 Me.cmdReport.Visible = False
-            ElseIf vbError.Number = 8152 Then
+            ElseIf sqlError.Number = 8152 Then
                 WarningDialog()
                 Me.lblErrorTitle.Text = "Text Exceeds Maximum Length"
                 Me.lblErrorMessage.Text = "The Text Entered has Exceeded the Maximum Length Allowed."
