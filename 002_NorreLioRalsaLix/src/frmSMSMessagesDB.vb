@@ -507,8 +507,8 @@ Public Class frmSMSMessagesDB
     End Function
 
     Private Sub LoadServer()
-        Dim oSMSRepSet As New clServerSetDBSMS(clServerSetDBSMS.ObberenApplication.SMSTerminal)
-        For Each oSD As clServerSetDB In oSMSRepSet
+        Dim oSMSDBSet As New clServerSetDBSMS(clServerSetDBSMS.ObberenApplication.SMSTerminal)
+        For Each oSD As clServerSetDB In oSMSDBSet
             ' Connections are matched by display name. If none match, oServ keeps its previous
             ' values; if several match, the last one wins.
             If oSD.ServerName = cboDatabase.Text Then
@@ -541,7 +541,7 @@ Public Class frmSMSMessagesDB
                 oServ.mCompanyField = oSD.mCompanyField
             End If
         Next
-        oSMSRepSet = Nothing
+        oSMSDBSet = Nothing
     End Sub
 
 #End Region
