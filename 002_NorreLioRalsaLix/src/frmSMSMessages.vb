@@ -292,8 +292,7 @@ retry:          Try
             Dim frmSMSMessagesDB As New frmSMSMessagesDB
 
             'show form
-            Dim answer As DialogResult = frmSMSMessagesDB.ShowDialog(Me)
-            If answer <> Windows.Forms.DialogResult.OK Then
+            If frmSMSMessagesDB.ShowDialog(Me) <> Windows.Forms.DialogResult.OK Then
                 frmSMSMessagesDB.Dispose()
                 Exit Sub
             End If
