@@ -8,7 +8,6 @@ Public Class clSMS
     End Sub
     Default Public ReadOnly Property Messages(ByVal Index As Integer) As clSMSMessage
         Get
-            ' An index outside the list throws ArgumentOutOfRangeException.
             Return DirectCast(MyBase.InnerList.Item(Index), clSMSMessage)
         End Get
     End Property

@@ -521,9 +521,7 @@ Public Class frmErrorDialog
             Application.DoEvents()
             MasterString = MasterString & oPassedError.Message
             ' The 4000-character cap applies to the whole payload, so the prefix uses up part of
-            ' the room for the message. For example, a 10-character product name, a 7-character
-            ' version and "Evaluation," take 30 characters with their commas, leaving 3970 for the
-            ' message.
+            ' the room for the message.
             MasterString = Mid(MasterString, 1, 4000)
             Dim StackToString As String
             ' The stack trace is capped separately and does not share the payload's 4000
@@ -532,7 +530,6 @@ Public Class frmErrorDialog
 
             Dim uService As New NorreLio.Obberen.Common.Settings.clMelleMex
             uService.uReportError(UI.txtEmail.Text, MasterString, StackToString)
-            ' Reached only if uReportError returns without throwing. The dialog then closes.
             MessageBox.Show("Your report was sent successfully." & vbCrLf & vbCrLf & "The majority of reported errors stem from operating system problems, network problems, or printer problems. Obberen is unable to determine every error that could possibly occur. If this report contains a valid software fault, your contribution will help to improve future releases. Our development team does inspect every report sent." & vbCrLf & vbCrLf & "We thank you for your time in sending this report to us. If you continue to receive errors your can’t resolve, please contact your nearest Obberen dealer to assist you.", Application.ProductName, MessageBoxButtons.OK, MessageBoxIcon.Information)
 
             Me.Close()

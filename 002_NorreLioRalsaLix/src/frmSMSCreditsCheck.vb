@@ -2,8 +2,6 @@ Public Class frmSMSCreditsCheck
 
     Private Sub cmdCheckNow_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdCheckNow.Click
         Try
-            ' Shows a wait cursor during the gateway call; Finally restores it even when the call
-            ' throws.
             Cursor.Current = Cursors.WaitCursor
 
             Dim ClGateway As New clSMSGateway

@@ -73,8 +73,6 @@ Public Class frmSMSMessagesDB
                 ' half-loaded form.
                 Call ClearForm()
             Finally
-                ' The connection is created before the Try, so it is never Nothing here even if
-                ' opening it failed.
                 If sqlCon.State <> ConnectionState.Closed Then
                     sqlCon.Close()
                 End If

@@ -24,7 +24,6 @@ Public Class frmSplashAbout
         Me.Text = "About " & Application.ProductName
         lblName.Text = Application.ProductName
         lblVersion.Text = PL_ProductVersion
-        ' This replaces the designer's placeholder value on every load.
         lblDataVersion.Text = CStr(1043)
 
         '********************
