@@ -149,15 +149,15 @@ Public Module mSysFunctions
     ''' </summary>
     Public Function AccountLegend(ByVal AccountType As Integer) As String
         Select Case AccountType
-            Case 1
+            Case mEnums.PL_AccountType.Asset
                 Return "Assets"
-            Case 2
+            Case mEnums.PL_AccountType.Liability
                 Return "Liability"
-            Case 3
+            Case mEnums.PL_AccountType.Equity
                 Return "Equity"
-            Case 4
+            Case mEnums.PL_AccountType.Revenue
                 Return "Revenue"
-            Case 5
+            Case mEnums.PL_AccountType.Expense
                 Return "Expense"
         End Select
         Return ""
@@ -169,97 +169,97 @@ Public Module mSysFunctions
     ''' </summary>
     Public Function AccountClass(ByVal AccClass As Integer) As String
         Select Case AccClass
-            Case 0
+            Case mEnums.PL_AccountClass.Asset
                 Return "Asset"
-            Case 1
+            Case mEnums.PL_AccountClass.AssetCash
                 Return "Cash"
-            Case 2
+            Case mEnums.PL_AccountClass.Bank
                 Return "Bank"
-            Case 3
+            Case mEnums.PL_AccountClass.AccountsReceivable
                 Return "Accounts Receivable"
-            Case 4
+            Case mEnums.PL_AccountClass.AllowanceForBadDebts
                 Return "Allowance For Bad Debts"
-            Case 5
+            Case mEnums.PL_AccountClass.Inventory
                 Return "Inventory"
-            Case 6
+            Case mEnums.PL_AccountClass.Investments
                 Return "Investments"
-            Case 7
+            Case mEnums.PL_AccountClass.FixedAsset
                 Return "Fixed Asset"
-            Case 8
+            Case mEnums.PL_AccountClass.AccumAmortAndDepreciation
                 Return "Accum. Amort. & Depreciation"
-            Case 9
+            Case mEnums.PL_AccountClass.OtherAsset
                 Return "Other Asset"
-            Case 10
+            Case mEnums.PL_AccountClass.Liability
                 Return "Liability"
-            Case 11
+            Case mEnums.PL_AccountClass.LiablityCash
                 Return "Cash"
-            Case 12
+            Case mEnums.PL_AccountClass.CreditCard
                 Return "Credit Card"
-            Case 13
+            Case mEnums.PL_AccountClass.AccountsPayable
                 Return "Accounts Payable"
-            Case 14
+            Case mEnums.PL_AccountClass.OtherPayable
                 Return "Other Payable"
-            Case 15
+            Case mEnums.PL_AccountClass.SalesTaxPayable
                 Return "Sales Tax Payable"
-            Case 16
+            Case mEnums.PL_AccountClass.PayrollTaxPayable
                 Return "Payroll Tax Payable"
-            Case 17
+            Case mEnums.PL_AccountClass.EmployeeDeductionsPayable
                 Return "Employee Deductions Payable"
-            Case 18
+            Case mEnums.PL_AccountClass.IncomeTaxPayable
                 Return "Income Tax Payable"
-            Case 19
+            Case mEnums.PL_AccountClass.ShortTermDebt
                 Return "Short Term Debt"
-            Case 20
+            Case mEnums.PL_AccountClass.LongTermDebt
                 Return "Long Term Debt"
-            Case 21
+            Case mEnums.PL_AccountClass.Equity
                 Return "Equity"
-            Case 22
+            Case mEnums.PL_AccountClass.EquityCash
                 Return "Equity Cash"
-            Case 23
+            Case mEnums.PL_AccountClass.OwnerParnterContributions
                 Return "Owner/Parnter Contributions"
-            Case 24
+            Case mEnums.PL_AccountClass.OwnerPartnerWithdrawls
                 Return "Owner/Partner Withdrawls"
-            Case 25
+            Case mEnums.PL_AccountClass.ShareCapital
                 Return "Share Capital"
-            Case 26
+            Case mEnums.PL_AccountClass.Dividends
                 Return "Dividends"
-            Case 27
+            Case mEnums.PL_AccountClass.RetainedEarnings
                 Return "Retained Earnings"
-            Case 28
+            Case mEnums.PL_AccountClass.CurrentEarnings
                 Return "Current Earnings"
-            Case 29
+            Case mEnums.PL_AccountClass.Revenue
                 Return "Revenue (GP)"
-            Case 30
+            Case mEnums.PL_AccountClass.OperatingRevenue
                 Return "Operating Revenue (GP)"
-            Case 31
+            Case mEnums.PL_AccountClass.NonOperatingRevenue
                 Return "Non-Operating Revenue"
-            Case 32
+            Case mEnums.PL_AccountClass.OtherRevenue
                 Return "Other Revenue"
-            Case 33
+            Case mEnums.PL_AccountClass.Gain
                 Return "Gain"
-            Case 34
+            Case mEnums.PL_AccountClass.Expense
                 Return "Expense"
-            Case 35
+            Case mEnums.PL_AccountClass.CostOfGoodsSold
                 Return "Cost Of Goods Sold (GP)"
-            Case 36
+            Case mEnums.PL_AccountClass.OperatingExpense
                 Return "Operating Expense (GP)"
-            Case 37
+            Case mEnums.PL_AccountClass.GeneralAndAdminExpense
                 Return "General & Admin Expense"
-            Case 38
+            Case mEnums.PL_AccountClass.AmortAndDepreciationExpense
                 Return "Amort. / Depreciation Expense"
-            Case 39
+            Case mEnums.PL_AccountClass.BadDebtExpense
                 Return "Bad Debt Expense"
-            Case 40
+            Case mEnums.PL_AccountClass.EmployeeBenefitExpense
                 Return "Employee Benefits"
-            Case 41
+            Case mEnums.PL_AccountClass.PayrollExpense
                 Return "Payroll Expense"
-            Case 42
+            Case mEnums.PL_AccountClass.InterestExpense
                 Return "Interest Expense"
-            Case 43
+            Case mEnums.PL_AccountClass.IncomeTaxExpense
                 Return "Income Tax Expense"
-            Case 44
+            Case mEnums.PL_AccountClass.NonOperatingExpense
                 Return "Non-Operating Expense"
-            Case 45
+            Case mEnums.PL_AccountClass.Loss
                 Return "Loss"
         End Select
         Return ""
