@@ -470,15 +470,13 @@ Public Module mSysFunctions
         ' * If date passed in lower than begin of current year furtherance is of the periods, then the date must be in a year later.
         ' INPUTS: Date .
 
-        Dim CurrentYearEnds As DateTime
         Dim CurrentYearBegan As DateTime
         Dim DatePassedMonth As Integer
         Dim YearBeganMonth As Integer
 
         DatePassedMonth = InputDate.Month             ' get month only from passed date
 
-        CurrentYearBegan = CDate(dteCurrentYearBegan)
-        CurrentYearEnds = CDate(dteCurrentYearEnds)
+        CurrentYearBegan = dteCurrentYearBegan
 
         YearBeganMonth = CurrentYearBegan.Month       ' get month only from begin of year
 
@@ -504,15 +502,13 @@ Public Module mSysFunctions
         ' * If date passed in lower than begin of current year furtherance is of the periods, then the date must be in a year later.
         ' INPUTS: Date .
 
-        Dim CurrentYearEnds As DateTime
         Dim CurrentYearBegan As DateTime
         Dim DatePassedMonth As Integer
         Dim YearBeganMonth As Integer
 
         DatePassedMonth = InputDate.Month             ' get month only from passed date
 
-        CurrentYearBegan = CDate(dteLYStarted)
-        CurrentYearEnds = CDate(dteLYEnded)
+        CurrentYearBegan = dteLYStarted
 
         YearBeganMonth = CurrentYearBegan.Month       ' get month only from begin of year
 
