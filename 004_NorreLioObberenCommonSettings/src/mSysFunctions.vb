@@ -436,26 +436,26 @@ Public Module mSysFunctions
     ''' </summary>
     Function StripCharsFromNumber(ByVal Number As String) As String
 
-        Dim strLocalSTring As String
-        Dim inti As Integer
+        Dim Stripped As String
+        Dim i As Integer
 
         ' strips out all text characters and returning only the number part of the string if any
         If (Number Is Nothing) Then Return ""
 
-        strLocalSTring = Number
+        Stripped = Number
         ' Removing a character only shifts the characters after it, which have already been
         ' visited, so the indexes still to visit stay valid. Only ASCII 48 to 57 are kept, e.g.
         ' "A1-2b3" gives "123".
-        For inti = strLocalSTring.Length To 1 Step -1   ' loop backwards as text characters will increase the total number of characters at the back of the string
-            If Asc(Mid$(strLocalSTring, inti, 1)) >= 48 And Asc(Mid(strLocalSTring, inti, 1)) <= 57 Then
+        For i = Stripped.Length To 1 Step -1   ' loop backwards as text characters will increase the total number of characters at the back of the string
+            If Asc(Mid$(Stripped, i, 1)) >= 48 And Asc(Mid(Stripped, i, 1)) <= 57 Then
                 ' number
             Else
                 ' alpha character or other other character, remove from string
-                strLocalSTring = strLocalSTring.Remove(inti - 1, 1)
+                Stripped = Stripped.Remove(i - 1, 1)
             End If
-        Next inti
+        Next i
 
-        Return strLocalSTring
+        Return Stripped
 
     End Function
 
@@ -535,7 +535,7 @@ Public Module mSysFunctions
 
         Dim LOC_DateTime As DateTime
         Dim LOC_Day As Integer = 0
-        Dim LOC_NextMonth As Integer = 0
+        Dim LOC_NextMonthDay As Integer = 0
 
         Select Case Method
             Case mEntEnums.PL_TermsStatementDateIs.LastDay
@@ -558,11 +558,11 @@ Public Module mSysFunctions
             ' get the actual day in the month eg 31 day for a date of the 31 day, or 28/29 if February
             Select Case Method
                 Case mEntEnums.PL_TermsStatementDateIs.LastDay
-                    LOC_NextMonth = DateTime.DaysInMonth(LOC_DateTime.Year, LOC_DateTime.Month)
+                    LOC_NextMonthDay = DateTime.DaysInMonth(LOC_DateTime.Year, LOC_DateTime.Month)
                 Case Else
-                    LOC_NextMonth = CType(Method, Integer) + 1
+                    LOC_NextMonthDay = CType(Method, Integer) + 1
             End Select
-            LOC_DateTime = New Date(LOC_DateTime.Year, LOC_DateTime.Month, LOC_NextMonth)
+            LOC_DateTime = New Date(LOC_DateTime.Year, LOC_DateTime.Month, LOC_NextMonthDay)
         End If
 
         ' assign back to function return
