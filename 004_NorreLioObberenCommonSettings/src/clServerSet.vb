@@ -203,8 +203,7 @@ Public Class clServerSet
                     Return oServer
                 End If
             Next
-            Dim oNew As New clServerSetDT
-            Return oNew
+            Return New clServerSetDT
         End Get
     End Property
 
@@ -221,8 +220,7 @@ Public Class clServerSet
                     Return oServer
                 End If
             Next
-            Dim oNew As New clServerSetDT
-            Return oNew
+            Return New clServerSetDT
         End Get
     End Property
 
@@ -470,8 +468,7 @@ Public Class clServerSetDBSMS
                     Return oServer
                 End If
             Next
-            Dim onewServer = New clServerSetDB
-            Return onewServer
+            Return New clServerSetDB
         End Get
     End Property
 
@@ -483,8 +480,7 @@ Public Class clServerSetDBSMS
                 oServer = CType(Me.InnerList(i), clServerSetDB)
                 Return oServer
             Next
-            Dim oNew As New clServerSetDB
-            Return oNew
+            Return New clServerSetDB
         End Get
     End Property
 
