@@ -329,23 +329,33 @@ Public Class SmsProgramStartTests
         Dim click As String = " mousemove --window %1 " & (probe.ToolStrip1.Left + button.Left + button.Width \ 2) & " " & (probe.ToolStrip1.Top + button.Top + button.Height \ 2) & " click 1"
         Dim search As String = "search --onlyvisible --name ""^" & probe.Text & "$"""
         probe.Dispose()
+        ' Until its queue runs, the probe's window stays on screen over the program's and takes the clicks.
+        Application.DoEvents()
         Dim updater As String = Nothing
-        Dim updaterId As Integer
+        Dim updaterIds As New List(Of Integer)
+        Dim findUpdaters = Sub()
+                               For Each d As String In Directory.GetDirectories("/proc")
+                                   Dim line As String = ""
+                                   Try
+                                       line = File.ReadAllText(Path.Combine(d, "cmdline")).Replace(ChrW(0), " ").Trim()
+                                   Catch ex As IOException
+                                   End Try
+                                   If line.Contains("ObberenUpdater.exe") AndAlso Not updaterIds.Contains(CInt(Path.GetFileName(d))) Then updater = line : updaterIds.Add(CInt(Path.GetFileName(d)))
+                               Next
+                           End Sub
         ' The click finds no button until the main window is up.
         For i As Integer = 1 To 100
             XDoTool(search & click)
             Threading.Thread.Sleep(200)
-            For Each d As String In Directory.GetDirectories("/proc")
-                Dim line As String = ""
-                Try
-                    line = File.ReadAllText(Path.Combine(d, "cmdline")).Replace(ChrW(0), " ").Trim()
-                Catch ex As IOException
-                End Try
-                If line.Contains("ObberenUpdater.exe") Then updater = line : updaterId = CInt(Path.GetFileName(d))
-            Next
+            findUpdaters()
             If updater IsNot Nothing Then Exit For
         Next
-        If updater IsNot Nothing Then Diagnostics.Process.GetProcessById(updaterId).Kill()
+        ' A click just before the updater showed may have started a second one; each is stopped, as one left holds the run's output open.
+        Threading.Thread.Sleep(1500)
+        findUpdaters()
+        For Each id As Integer In updaterIds
+            Diagnostics.Process.GetProcessById(id).Kill()
+        Next
         Assert.EndsWith(Path.Combine(_bin, "ObberenUpdater.exe") & " 5 " & GetType(frmMain).Assembly.GetName().Version.Build & " 20", updater)
     End Sub
 
