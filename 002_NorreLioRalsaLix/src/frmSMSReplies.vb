@@ -13,9 +13,8 @@ Public Class frmSMSReplies
             Dim DsReplies As DataSet
             Dim drSMS As DataTableReader
             Dim clSMSReplies As New clSMSReplies
-            Dim ServerSettings As Obberen.Common.Settings.clServerSetSMS
             Dim SMS As New SMSGATE.SendSMS
-            ServerSettings = New Obberen.Common.Settings.clServerSetSMS
+            Dim ServerSettings As New Obberen.Common.Settings.clServerSetSMS
             ' New Replies passes the stored LastReplyID to the gateway; All Replies passes 0.
             DsReplies = SMS.RepliesDataset(ServerSettings.UserName, _
                                            ServerSettings.Password, _
